@@ -1,0 +1,3 @@
+Partial Class DGVVideos
+
+End Class

@@ -1,0 +1,29 @@
+Imports System.IO
+
+Public Class HelpManager
+
+    ''' <summary>
+    ''' An empty startFile opens index.html; any other value is taken as a path under HelpFiles\site
+    ''' beside the executable.
+    ''' </summary>
+    Public Shared Sub ShowHelp(ByVal startFile As String)
+
+        Dim baseDirname As String = Path.Combine(Application.StartupPath, "HelpFiles", "site")
+        Dim filepath As String = ""
+
+        If startFile = String.Empty Then
+            filepath = Path.Combine(baseDirname, "index.html")
+        Else
+            filepath = Path.Combine(baseDirname, startFile)
+        End If
+
+
+        DialogWebHelp.RunDialog(filepath)
+
+    End Sub
+
+    Public Shared Sub ShowHelp()
+        ShowHelp("")
+    End Sub
+
+End Class
