@@ -440,68 +440,6 @@ Public Class file_item_element
 End Class
 
 
-Public Class sched_item_element
-    <XmlAttribute("mode")>
-    Public mode As String = ""
-    <XmlAttribute("start_day")>
-    Public startDay As String = ""
-    <XmlAttribute("start_time")>
-    Public startTime As String = ""
-    <XmlAttribute("end_day")>
-    Public endDay As String = ""
-    <XmlAttribute("end_time")>
-    Public endTime As String = ""
-    <XmlAttribute("start_tod")>
-    Public startTod As Integer = 0
-    ''' <summary>
-    ''' XmlSerializer writes a Boolean as "true" or "false", unlike the 0/1 Integer flags used
-    ''' elsewhere here, such as sync, sm and purge.
-    ''' </summary>
-    <XmlAttribute("day_event")>
-    Public day_event As Boolean = False
-
-    Public Sub New()
-    End Sub
-End Class
-
-
-Public Class pl_item_element
-    <XmlAttribute("index")>
-    Public index As Integer = 0
-    <XmlAttribute("file")>
-    Public file As String = ""
-    <XmlAttribute("start_tod")>
-    Public start As Integer = 0
-    ''' <summary>
-    ''' End is a Visual Basic keyword, hence the brackets. The XML carries the attribute names
-    ''' start_tod and end_tod, not the field names start and end.
-    ''' </summary>
-    <XmlAttribute("end_tod")>
-    Public [end] As Integer = 0
-    <XmlAttribute("play_dur")>
-    Public play_dur As Integer = 0
-    <XmlAttribute("file_size")>
-    Public file_size As Long = 0
-    <XmlAttribute("image_dur")>
-    Public image_dur As Integer = 1
-    ''' <summary>
-    ''' XmlIgnore keeps this value out of the XML, so it is lost on any serialize and deserialize
-    ''' round trip.
-    ''' </summary>
-    <XmlIgnore()>
-    Public imageDur1 As Integer = 0
-
-    Public Sub New()
-
-    End Sub
-
-    Public Sub New(index As Integer)
-        Me.index = index
-    End Sub
-
-End Class
-
-
 Public Class day_item_element
     <XmlAttribute("day")>
     Public day As String = ""
@@ -661,21 +599,6 @@ Public Class cfg_item_element
     End Sub
 End Class
 
-Public Class server_item_element
-    <XmlAttribute("id")>
-    Public id As String = ""
-    <XmlAttribute("address")>
-    Public address As String = ""
-End Class
-
-Public Class lo_file_element
-
-End Class
-
-Public Class lo_pl_item_element
-
-End Class
-
 Public Class dlrequest
     <XmlAttribute("allow")>
     Public allow As Integer = 0
@@ -717,22 +640,6 @@ Public Class dlrequest_server_element
 
     Public Sub New(ByVal id As String)
         Me.id = id
-    End Sub
-End Class
-
-Public Class vb_item_element
-    <XmlAttribute("index")>
-    Public index As Integer = 0
-    <XmlAttribute("playlist")>
-    Public playlist As Integer = 0
-
-    Public Sub New()
-
-    End Sub
-
-    Public Sub New(ByVal index As Integer, ByVal playlist As Integer)
-        Me.index = index
-        Me.playlist = playlist
     End Sub
 End Class
 
