@@ -120,6 +120,12 @@ Public Class DataManagerAdmin
             errMsg += "Database error: " + errText + vbCrLf
         End If
 
+        If (errMsg.Length) Then
+            errMessage = errMsg
+            Return False
+        Else
+            Return True
+        End If
     End Function
 
     ''' <summary>

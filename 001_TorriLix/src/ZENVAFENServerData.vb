@@ -334,11 +334,11 @@ Public Class DBILocal
         Return ret
     End Function
 
-    'this function currently only works on 'plsummary' table
+    'this function currently only works on 'pcountsummary' table
     Public Function RowCount(ByVal dbconn As String, ByRef dt As System.Data.DataTable, ByRef ErrorString As String) As Boolean Implements IDBI.RowCount
         Dim ret As Boolean = True
         'determine select statement
-        Dim select_sql As String = "select count(log_id) from tbl_plsummary"
+        Dim select_sql As String = "select count(log_id) from tbl_pcountsummary"
         Dim dbconnection As New VistaDB.Provider.VistaDBConnection(dbconn)
         Dim dataComm As New VistaDB.Provider.VistaDBDataAdapter
 
@@ -724,7 +724,7 @@ Public Class DTCustomer
         mDT.Columns.Add(cIndex.street.ToString, GetType(String))       '2
         mDT.Columns.Add(cIndex.city.ToString, GetType(String))      '3
         mDT.Columns.Add(cIndex.state.ToString, GetType(String))       '4
-        mDT.Columns.Add(cIndex.postal_code.ToString, GetType(String))       '5
+        mDT.Columns.Add(cIndex.zip.ToString, GetType(String))       '5
 
         mDT.Columns.Add(cIndex.contact_name.ToString, GetType(String))       '6
         mDT.Columns.Add(cIndex.phone.ToString, GetType(String))       '7
@@ -738,7 +738,7 @@ Public Class DTCustomer
         street = 2
         city = 3
         state = 4
-        postal_code = 5
+        zip = 5
         contact_name = 6
         phone = 7
         description = 8
