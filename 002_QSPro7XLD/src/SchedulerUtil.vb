@@ -83,9 +83,7 @@ Public Class SchedulerUtil
     ''' <remarks>Do not include the current id when creating new id</remarks>
     Private Shared Function MakeHexHash(ByVal strData As String) As String
         ' Returns the MD5 of the string in hex; the same input always yields the same id.
-        Dim myhash As New EncryptionClassLibrary.Encryption.Hash(EncryptionClassLibrary.Encryption.Hash.Provider.MD5)
-        Dim mydata As New EncryptionClassLibrary.Encryption.Data(strData)
-        Return myhash.Calculate(mydata).Hex
+        Return QuaraRel.MD5Sum.FromByteArray(System.Text.Encoding.UTF8.GetBytes(strData))
     End Function
 
     ''' <summary>

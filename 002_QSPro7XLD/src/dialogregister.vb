@@ -19,15 +19,15 @@ Public Class DialogRegister
     Private Sub btnLater_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLater.Click
         Dim f2 As New DialogLongMessage()
         Dim str As String = "This poduct is not registered. Functionality is limited as follows:" & vbCrLf & vbCrLf & _
-            "Not Registered:  " & EXPIRE_DAYS & " day evaluation, Player limit = 1" & vbCrLf & vbCrLf & _
+            "Not Registered:  " & Main.EXPIRE_DAYS & " day evaluation, Player limit = 1" & vbCrLf & vbCrLf & _
             "Registered:  Unlimited use, Player limit = 25"
 
         If (bLimitedMessage) Then
             str = str + vbCrLf + vbCrLf + "30 day evaluation period has expired! Functionality further limited. Please register."
         ElseIf mEvalDaysLeft = 1 Then
-            str = str & vbCrLf & vbCrLf & "You have " & mEvalDaysLeft & " day left of the " & EXPIRE_DAYS & " day evaluation period"
+            str = str & vbCrLf & vbCrLf & "You have " & mEvalDaysLeft & " day left of the " & Main.EXPIRE_DAYS & " day evaluation period"
         Else
-            str = str & vbCrLf & vbCrLf & "You have " & mEvalDaysLeft & " days left of the " & EXPIRE_DAYS & " day evaluation period"
+            str = str & vbCrLf & vbCrLf & "You have " & mEvalDaysLeft & " days left of the " & Main.EXPIRE_DAYS & " day evaluation period"
         End If
 
         f2.SetTitleAndMessage("Not Registered", str)
