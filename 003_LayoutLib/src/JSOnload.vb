@@ -13,6 +13,7 @@ Public Class JSOnload
 
     Private mTimerList As List(Of TimerObj)
     Private mFunctionList As List(Of FunctionObj)
+    Private mGenericCode As String = ""
 
     Public Sub New()
         mTimerList = New List(Of TimerObj)
@@ -48,7 +49,7 @@ Public Class JSOnload
     End Sub
 
     Public Sub AddGenericJSCode(ByVal code As String)
-
+        mGenericCode &= code & vbCrLf
     End Sub
 
     ''' <summary>
@@ -61,8 +62,8 @@ Public Class JSOnload
     Public Function GenerateJSCode() As String
         Dim myJSCode As String = ""
 
-        ' Everything goes into one initializePage function. Timers always come before function
-        ' calls, whatever order they were added in.
+        ' Everything goes into one initializePage function: timers first, then function calls, then
+        ' generic code, whatever order they were added in.
         myJSCode = "function initializePage()" & vbCrLf & "{" & vbCrLf
 
         For Each myTimer As TimerObj In mTimerList
@@ -75,6 +76,8 @@ Public Class JSOnload
             ' "show(1,'a');".
             myJSCode &= myFunc.Name & "(" & myFunc.Parms & ");" & vbCrLf
         Next
+
+        myJSCode &= mGenericCode
 
         myJSCode &= "}" & vbCrLf
 

@@ -64,7 +64,7 @@ Public Class LZCustomRss
 
 
   Private Function GeneratedStyles(websiteType As WebsiteCreator.WebSiteTypes, boptsMask As Integer, cc As CoordConvert, outputFilePrefix As String, EditMode As Boolean) As String
-    Dim sbStyle As New Text.StringBuilder("")
+    Dim sbStyle As New System.Text.StringBuilder("")
 
     sbStyle.AppendLine()
     ' When text opacity is not ignored, the style targets the id with suffix "1" instead of the

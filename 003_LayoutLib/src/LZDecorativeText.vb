@@ -43,7 +43,7 @@ Public Class LZDecorativeText
   ''' the rule is in output page pixels.
   ''' </summary>
   Private Function GeneratedStyles(cc As CoordConvert, outputFilePrefix As String, wsType As WebsiteCreator.WebSiteTypes) As String
-    Dim sb As New Text.StringBuilder("")
+    Dim sb As New System.Text.StringBuilder("")
 
     Dim nBp As New LayoutPadding(BorderSize)
 

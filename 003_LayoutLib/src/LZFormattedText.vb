@@ -45,7 +45,7 @@ Public Class LZFormattedText
   ''' the textarea in edit mode.
   ''' </summary>
   Private Function GeneratedStyles(websiteType As WebsiteCreator.WebSiteTypes, boptsMask As Integer, cc As CoordConvert, outputFilePrefix As String, EditMode As Boolean) As String
-    Dim sb As New Text.StringBuilder("")
+    Dim sb As New System.Text.StringBuilder("")
 
     sb.AppendLine()
     ' In opacity mode this first rule styles the background div, so its id gets the suffix 1.

@@ -71,7 +71,7 @@ Public Class LZHtmlWidget
                                      ByVal cc As CoordConvert, _
                                       ByVal outputFilePrefix As String, _
                                       ByVal EditMode As Boolean) As String
-        Dim retval As New Text.StringBuilder("")
+        Dim retval As New System.Text.StringBuilder("")
         ' BorderSize on all four sides, converted to output units before use.
         Dim defaultStyles As New LayoutPadding(BorderSize)
 
@@ -300,7 +300,7 @@ Public Class LZHtmlWidget
                                       ByVal outputFilePrefix As String, _
                                       ByVal EditMode As Boolean) As String
 
-        Dim retval As New Text.StringBuilder("")
+        Dim retval As New System.Text.StringBuilder("")
         Dim retstring As String = ""
 
         If (Not EnableAutoUpdate) Then
@@ -539,7 +539,7 @@ Public Class LZHtmlWidget
                                                ByVal cc As CoordConvert, _
                                                   ByVal outputFilePrefix As String, _
                                                   ByVal EditMode As Boolean) As String
-        Dim retval As New Text.StringBuilder("")
+        Dim retval As New System.Text.StringBuilder("")
 
         Dim defaultStyles As New LayoutPadding(BorderSize)
 
@@ -632,7 +632,7 @@ Public Class LZHtmlWidget
 
         Dim wpcObjName As String = WebsiteUtil.WebSafeName(Name)
 
-        Dim mainHTML As New Text.StringBuilder("")
+        Dim mainHTML As New System.Text.StringBuilder("")
         Dim stylesBlock As String
         Dim htmlBlock As String
 

@@ -60,7 +60,7 @@ Public Class LZScrollViewer
     ''' through cc, so the output is in page pixels, not layout units.
     ''' </summary>
     Private Function GeneratedStyles(ByVal websiteType As WebsiteCreator.WebSiteTypes, ByVal boptsMask As Integer, ByVal cc As CoordConvert, ByVal outputFilePrefix As String, ByVal EditMode As Boolean) As String
-        Dim sb As New Text.StringBuilder("")
+        Dim sb As New System.Text.StringBuilder("")
         sb.AppendLine()
 
         If IgnoreTextOpacity = False Then
@@ -203,7 +203,7 @@ Public Class LZScrollViewer
         returnVal.JSComponents = New List(Of JSComponent)
         returnVal.AdditionalFiles = GetAdditionalFileList(websiteType, boptsMask, cc, outputFilePrefix, EditMode)
 
-        Dim fullHtml As Text.StringBuilder = New Text.StringBuilder()
+        Dim fullHtml As System.Text.StringBuilder = New System.Text.StringBuilder()
         Dim webName As String = WebsiteUtil.WebSafeName(Name)
         fullHtml.AppendLine(String.Format("    <div id=""{0}"">", webName))
 

@@ -97,7 +97,7 @@ Public Class LZSlideShowJQ
     End Sub
 
     Private Function GeneratedStyles(cc As CoordConvert, ByVal outputFilePrefix As String, ByVal wsType As WebsiteCreator.WebSiteTypes) As String
-        Dim ss As New Text.StringBuilder("")
+        Dim ss As New System.Text.StringBuilder("")
         Dim outerPad As New LayoutPadding(Me.BorderSize)
 
         ss.AppendLine()
@@ -206,7 +206,7 @@ Public Class LZSlideShowJQ
     End Function
 
     Private Function GeneratedHTML(cc As CoordConvert, ByVal outputFilePrefix As String)
-        Dim ss As New Text.StringBuilder("")
+        Dim ss As New System.Text.StringBuilder("")
 
         Dim safeName As String = WebsiteUtil.WebSafeName(Me.Name)
         ss.AppendLine(String.Format("    <div id=""{0}"">", safeName))

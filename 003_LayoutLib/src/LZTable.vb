@@ -238,21 +238,21 @@ Public Class LZTable
             '
             ' begin generated code
             Dim colNum As Integer = NumberOfCols
-            ' Only the first four columns get a script line: the bare id, then the suffixes 'a',
-            ' 'b' and 'c'. Columns after the fourth are not touched by the script.
+            ' Only the first four columns get a script line, for the cell spans {name}{row}_0 to
+            ' {name}{row}_3. Columns after the fourth are not touched by the script.
             Dim js_set As String = ""
             Dim spaceStr As String = vbTab & vbTab & vbTab & vbTab & vbTab & vbTab
 
-            js_set = "document.getElementById('$WPC_NAME$'+(a)).innerHTML = ""&nbsp;""" & vbCrLf
+            js_set = "document.getElementById('$WPC_NAME$'+(a)+'_0').innerHTML = ""&nbsp;""" & vbCrLf
 
             If colNum > 1 Then
-                js_set &= spaceStr & "document.getElementById('$WPC_NAME$'+(a)+'a').innerHTML = ""&nbsp;""" & vbCrLf
+                js_set &= spaceStr & "document.getElementById('$WPC_NAME$'+(a)+'_1').innerHTML = ""&nbsp;""" & vbCrLf
 
                 If colNum > 2 Then
-                    js_set &= spaceStr & "document.getElementById('$WPC_NAME$'+(a)+'b').innerHTML = ""&nbsp;""" & vbCrLf
+                    js_set &= spaceStr & "document.getElementById('$WPC_NAME$'+(a)+'_2').innerHTML = ""&nbsp;""" & vbCrLf
 
                     If colNum > 3 Then
-                        js_set &= spaceStr & "document.getElementById('$WPC_NAME$'+(a)+'c').innerHTML = ""&nbsp;""" & vbCrLf
+                        js_set &= spaceStr & "document.getElementById('$WPC_NAME$'+(a)+'_3').innerHTML = ""&nbsp;""" & vbCrLf
                     End If
                 End If
             End If
@@ -264,18 +264,18 @@ Public Class LZTable
 
             ' now for real table cell data
 
-            js_set = "document.getElementById('$WPC_NAME$'+(a)).innerHTML = x[a].childNodes[1].textContent;" & vbCrLf
+            js_set = "document.getElementById('$WPC_NAME$'+(a)+'_0').innerHTML = x[a].childNodes[1].textContent;" & vbCrLf
 
             ' The indexes 1, 3, 5 and 7 skip the whitespace text nodes between element children in
             ' the parsed XML. They pick the first four child elements of each item.
             If colNum > 1 Then
-                js_set &= spaceStr & "document.getElementById('$WPC_NAME$'+(a)+'a').innerHTML = x[a].childNodes[3].textContent;" & vbCrLf
+                js_set &= spaceStr & "document.getElementById('$WPC_NAME$'+(a)+'_1').innerHTML = x[a].childNodes[3].textContent;" & vbCrLf
 
                 If colNum > 2 Then
-                    js_set &= spaceStr & "document.getElementById('$WPC_NAME$'+(a)+'b').innerHTML = x[a].childNodes[5].textContent;" & vbCrLf
+                    js_set &= spaceStr & "document.getElementById('$WPC_NAME$'+(a)+'_2').innerHTML = x[a].childNodes[5].textContent;" & vbCrLf
 
                     If colNum > 3 Then
-                        js_set &= spaceStr & "document.getElementById('$WPC_NAME$'+(a)+'c').innerHTML = x[a].childNodes[7].textContent;" & vbCrLf
+                        js_set &= spaceStr & "document.getElementById('$WPC_NAME$'+(a)+'_3').innerHTML = x[a].childNodes[7].textContent;" & vbCrLf
                     End If
                 End If
             End If

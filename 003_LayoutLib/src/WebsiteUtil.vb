@@ -68,7 +68,7 @@ Public Class WebsiteUtil
         sb.AppendLine()
 
         Select Case imgOpt.ResizingOption
-            Case LayoutImageOptions.LayoutImageResizingOption.NoResize
+            Case ResizingOptions.NoResize
                 ' With All=0 no position is written, so the image stays at the top left. An All of
                 ' -1 still writes the Left and Top offsets.
                 If bgPadding.All <> 0 Then
@@ -145,7 +145,7 @@ Public Class WebsiteUtil
             Result.Add(New KeyValuePair(Of String, String)("background-color", String.Format("{0}", bgColor.ToHTMLHex())))
 
             Select Case imgOpt.ResizingOption
-                Case LayoutImageOptions.LayoutImageResizingOption.NoResize
+                Case ResizingOptions.NoResize
                     ' The same position rule as the string version: nothing at All=0, and the
                     ' Left/Top offsets when All is -1.
                     If bgPadding.All <> 0 Then
