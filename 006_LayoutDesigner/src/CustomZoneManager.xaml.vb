@@ -25,7 +25,7 @@ Class CustomZoneManager
             Return False
         End If
 
-        Dim FolderName As String = MakeRandomDirectory(MyCustomZonePath())
+        Dim FolderName As String = FileIOUtils.MakeRandomDirectory(MyCustomZonePath())
 
         If FolderName = String.Empty Then
             errmsg = String.Format("Failed to create folder for collection in {0}", MyCustomZonePath)
@@ -87,29 +87,4 @@ Class CustomZoneManager
     End Sub
     Private Sub InitializeCustomZones()
     End Sub
-    Private Function MakeRandomDirectory(ByVal TopLevel As String) As String
-
-        Dim madedir As Boolean = True
-        ' GetRandomFileName gives a name with no directory part, so the new folder is always
-        ' directly under TopLevel.
-        Dim DirName As String = IO.Path.Combine(TopLevel, IO.Path.GetRandomFileName)
-
-        Try
-            If Not IO.Directory.Exists(DirName) Then
-                IO.Directory.CreateDirectory(DirName)
-            Else
-                madedir = False
-            End If
-        Catch ex As Exception
-            madedir = False
-        End Try
-
-        If madedir = True Then
-            Return DirName
-        Else
-            ' An empty string is the only failure signal, covering both a name collision and any
-            ' exception.
-            Return String.Empty
-        End If
-    End Function
 End Class
