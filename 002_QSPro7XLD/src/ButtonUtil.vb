@@ -114,7 +114,7 @@ Public Class ButtonUtil
 
             ' A disabled slot adds no media, no playlist and no layout files.
             If bIsEnabled Then
-                If ButtonSourceType = MP500ButtonConfiguration.MP500SourceTypes.media Then
+                If ButtonSourceType = MP500ButtonConfiguration.MP500SourceTypes.video Then
                     'here need to publish a item for the button
                     'get show name from source type in button config
                     'find the matching media in our table
@@ -198,7 +198,6 @@ Public Class ButtonUtil
                                         'error we can't find this
                                         Debug.Assert(True)
                                     End If
-                                ElseIf pl_item.Type = PlaylistItem.PlaylistItemType.pliWebClock Then
                                 End If
                             Next index_item
                         End If
@@ -303,7 +302,6 @@ Public Class ButtonUtil
                                             'error we can't find this
                                             Debug.Assert(True)
                                         End If
-                                    ElseIf pl_item.Type = PlaylistItem.PlaylistItemType.pliWebClock Then
                                     End If
                                 Next index_item
                             End If

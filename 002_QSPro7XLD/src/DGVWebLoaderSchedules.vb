@@ -29,7 +29,7 @@ Public Class DGVWebLoaderSchedules
 	End Sub
 
 	Sub [_New]()
-		Dim tblName As String = dataTBAdapter.DBTableName
+		Dim tblName As String = "tbl_web_loader_schedules"
 		Dim appPath = Application.StartupPath
 
 		Dim deleteImgPath = appPath + "\Img\delete_icon.png"

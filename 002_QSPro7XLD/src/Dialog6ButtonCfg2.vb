@@ -291,7 +291,7 @@ Public Class Dialog6ButtonCfg2
         Dim PlayerObjList As List(Of PlayerObj) = PlayerDataObj.Instance().GetPlayerObjList()
         '
         For Each p As PlayerObj In PlayerObjList
-            p.ToStringFormat = PlayerObj.EToString.speName
+            p.ToStringFormat = PlayerObj.FORMAT_NAME_ONLY
             Dim i As Integer = cboxPlayer.Items.Add(p)
             cboxPlayer.Items(i).Tag = p
         Next
@@ -487,7 +487,7 @@ Public Class Dialog6ButtonCfg2
         Dim row As DataRow = DataTablePlaylistInfo.Table.Rows.Find(plname)
         Dim plo As New PlayListObj()
         If Not IsNothing(row) Then
-            Dim data As String = DataTablePlaylistInfo.GetData(row, DTPlaylistInfo.Columns.PlaylistData, "")
+            Dim data As String = DataTablePlaylistInfo.GetData(row, DTPlaylistInfo.cIndex.media_playlist, "")
             If data.Length Then
                 plo = PlayListObj.DeSerialize(data)
                 For Index As Integer = 0 To plo.PlayList.Count - 1
@@ -499,18 +499,18 @@ Public Class Dialog6ButtonCfg2
                         p2.Type = PlaylistItem.PlaylistItemType.pliImage
                         p2.Duration = pli.Duration
                         If Not IsNothing(MediaRow) Then
-                            p2.FileName = dtm.GetData(MediaRow, DTMedia.Columns.LocalPlayerPath, mediaFilename)
+                            p2.FileName = dtm.GetData(MediaRow, DTMedia.cIndex.file_path, mediaFilename)
                             plo.PlayList(Index) = p2
                         Else
                             p2.FileName = mediaFilename
                             plo.PlayList(Index) = p2
                         End If
-                    ElseIf pli.Type = PlaylistItem.PlaylistItemType.pliMedia Then
+                    ElseIf pli.Type = PlaylistItem.PlaylistItemType.pliVideo Then
                         mediaFilename = pli.FileName
                         MediaRow = dtm.Table.Rows.Find(mediaFilename)
                         Dim p1 As New PlaylistItem()
                         If Not IsNothing(MediaRow) Then
-                            p1.FileName = dtm.GetData(MediaRow, DTMedia.Columns.LocalPlayerPath, mediaFilename)
+                            p1.FileName = dtm.GetData(MediaRow, DTMedia.cIndex.file_path, mediaFilename)
                             plo.PlayList(Index) = p1
                         Else
                             p1.FileName = mediaFilename

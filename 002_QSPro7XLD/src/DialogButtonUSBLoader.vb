@@ -65,7 +65,7 @@ Public Class DialogButtonUSBLoader
         If Not ButtonUtil.DoPublish(Me.mButtonConfig, DestDir, videoFileList, imageFileList, errList) Then
             If errList.Count <> 0 Then
                 Dim errstr = "ERROR: Failed to publish button configuration" & vbNewLine
-                For Each str In errList
+                For Each str As String In errList
                     errstr = errstr & str & vbNewLine
                 Next
                 MsgBox.Show(errstr)
@@ -162,7 +162,7 @@ Public Class DialogButtonUSBLoader
             EnableItems(True)
             If errList.Count <> 0 Then
                 Dim estr = ""
-                For Each str In errList
+                For Each str As String In errList
                     estr = estr & str & vbNewLine
                 Next
                 MsgBox.Show("Copy failed :" & vbNewLine & estr, "")
@@ -306,7 +306,7 @@ Public Class DialogButtonUSBLoader
             Dim dirs As String()
             dirs = Directory.GetDirectories(topDir)
 
-            For Each dir In dirs
+            For Each dir As String In dirs
                 Directory.Delete(dir, True)
             Next
 

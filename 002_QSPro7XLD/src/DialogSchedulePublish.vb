@@ -66,8 +66,8 @@ Public Class DialogSchedulePublish
 
         For Each R As DataRow In Main.DataManager.DataTableScheduleInfo2.Table.Rows
             ' Rows with a missing name or friendly name get "?" in its place.
-            Dim n As String = Main.DataManager.DataTableScheduleInfo2.GetData(R, DTScheduleInfo2.Columns.Name, "?")
-            Dim f As String = Main.DataManager.DataTableScheduleInfo2.GetData(R, DTScheduleInfo2.Columns.Friendly_Name, "?")
+            Dim n As String = Main.DataManager.DataTableScheduleInfo2.GetData(R, DTScheduleInfo2.cIndex.schedule_name, "?")
+            Dim f As String = Main.DataManager.DataTableScheduleInfo2.GetData(R, DTScheduleInfo2.cIndex.description, "?")
             Dim s As New CBoxItem(n, CBoxItem.MakeFriendlyName(n, f), Nothing)
 
             coll.Add(s)
@@ -342,7 +342,7 @@ Public Class DialogSchedulePublish
 
         ' The schedule's project data is stored serialized in the Vendor_Data column. An empty
         ' string is passed when that column has no value.
-        Dim p2 As WebLoaderProject2 = WebLoaderProject2.DeSerialize(dt.GetData(R, DTScheduleInfo2.Columns.Vendor_Data, ""))
+        Dim p2 As WebLoaderProject2 = WebLoaderProject2.DeSerialize(dt.GetData(R, DTScheduleInfo2.cIndex.schedule_data, ""))
 
         Dim fileList As New List(Of String)
         Dim fileListPicture As New List(Of String)

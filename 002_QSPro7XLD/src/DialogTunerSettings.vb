@@ -131,9 +131,9 @@ Public Class DialogTunerSettings
             Dim tet As TNETLoader.TLEventType = eo.EventType
             Select Case tet
                 Case TNETLoader.TLEventType.ETMessage
-                    AddMessage(eo.Message())
+                    AddMessage(eo.Message)
                 Case TNETLoader.TLEventType.ETError
-                    AddMessage(eo.Message())
+                    AddMessage(eo.Message)
                 Case TNETLoader.TLEventType.ET_get_tuner
                     Dim ed As TNETLoader.ed_get_tuner = eo.EventTypeData()
                     ' The selected item is the player that was queried, because cbPlayer stays

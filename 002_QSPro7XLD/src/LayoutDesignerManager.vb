@@ -27,6 +27,7 @@ Public Class LayoutDesignerManager
         mLayoutDir = layoutDir
 
         Me.mDefaultLDS = DefaultLDS
+        Me.mDefaultLDS.LayoutFolder = layoutDir
 
         mLDO.enableInteractivity = False
         mLDO.targetPlayer = "MP7XX"
@@ -75,8 +76,8 @@ Public Class LayoutDesignerManager
 
     Public Sub CopyLayout(ByVal templateRow As DataRow)
         With Me.mDataManager
-            Dim layoutname As Object = templateRow(DataTableTemplateInfo.cIndex.template_name)
-            Dim displayname As Object = templateRow(DataTableTemplateInfo.cIndex.description)
+            Dim layoutname As Object = templateRow(DTTemplateInfo.cIndex.template_name)
+            Dim displayname As Object = templateRow(DTTemplateInfo.cIndex.description)
             Dim NewName As String = ""
             Dim nameClash As Boolean = True
             Dim i As Integer = 0
@@ -97,7 +98,7 @@ Public Class LayoutDesignerManager
                 NewName = CType(layoutname, String)
             End If
 
-            Dim tn As String = CType(templateRow(DataTableTemplateInfo.cIndex.file_name), String)
+            Dim tn As String = CType(templateRow(DTTemplateInfo.cIndex.template_base), String)
 
             Me.mLDO.enableInteractivity = False
             ' The source file name goes with the new name. If NewName is not in the table,
@@ -110,9 +111,9 @@ Public Class LayoutDesignerManager
     ''' Keeps the stored name, so saving updates the existing row.
     ''' </summary>
     Public Sub EditLayout(ByVal templateRow As DataRow)
-        Dim layoutname As Object = templateRow(DataTableTemplateInfo.cIndex.template_name)
-        Dim tn As String = CType(templateRow(DataTableTemplateInfo.cIndex.file_name), String)
-        Dim displayname As Object = templateRow(DataTableTemplateInfo.cIndex.description)
+        Dim layoutname As Object = templateRow(DTTemplateInfo.cIndex.template_name)
+        Dim tn As String = CType(templateRow(DTTemplateInfo.cIndex.template_base), String)
+        Dim displayname As Object = templateRow(DTTemplateInfo.cIndex.description)
         Me.mLDO.enableInteractivity = False
         MainWindow.StartDesignerOpenLayout(New QSLayoutDescriptor(CType(layoutname, String), CType(displayname, String), tn), Me, Me.mDefaultLDS, Me.mLDO)
     End Sub
@@ -148,12 +149,12 @@ Public Class LayoutDesignerManager
         ' place; template_name stays the same.
         If Not IsNothing(dr) Then
 
-            Dim oldLayoutName As String = CType(mDataManager.DataTableTemplateInfo.GetData(dr, DataTableTemplateInfo.cIndex.template_name, ""), String)
-            mDataManager.DataTableTemplateInfo.SetData(dr, DataTableTemplateInfo.cIndex.description, QSL.LayoutDescription)
+            Dim oldLayoutName As String = CType(mDataManager.DataTableTemplateInfo.GetData(dr, DTTemplateInfo.cIndex.template_name, ""), String)
+            mDataManager.DataTableTemplateInfo.SetData(dr, DTTemplateInfo.cIndex.description, QSL.LayoutDescription)
 
-            mDataManager.DataTableTemplateInfo.SetData(dr, DataTableTemplateInfo.cIndex.layout, lc.Serialize())
-            Dim oldFilename As String = CType(mDataManager.DataTableTemplateInfo.GetData(dr, DataTableTemplateInfo.cIndex.file_name, ""), String)
-            ' file_name may hold inline XML instead of a path, and only a path is deleted. A
+            mDataManager.DataTableTemplateInfo.SetData(dr, DTTemplateInfo.cIndex.template_data, lc.Serialize())
+            Dim oldFilename As String = CType(mDataManager.DataTableTemplateInfo.GetData(dr, DTTemplateInfo.cIndex.template_base, ""), String)
+            ' template_base may hold inline XML instead of a path, and only a path is deleted. A
             ' failed delete is shown to the user but the save goes on.
             If Not oldFilename.StartsWith("<?xml") Then
                 Try
@@ -167,27 +168,27 @@ Public Class LayoutDesignerManager
             End If
 
             ' The row now points at the file given in QSL.LayoutFile.
-            mDataManager.DataTableTemplateInfo.SetData(dr, DataTableTemplateInfo.cIndex.file_name, QSL.LayoutFile)
+            mDataManager.DataTableTemplateInfo.SetData(dr, DTTemplateInfo.cIndex.template_base, QSL.LayoutFile)
 
             'next we need to create the preview image
             Dim previewImageString As String = PreviewManager.Instance.GeneratePreviewFromBitMap(preview)
 
-            mDataManager.DataTableTemplateInfo.SetData(dr, DataTableTemplateInfo.cIndex.previewImageString, previewImageString)
+            mDataManager.DataTableTemplateInfo.SetData(dr, DTTemplateInfo.cIndex.preview_id, previewImageString)
         Else
             ' NewRow only builds the row. It joins the table at Rows.Add, after every column is
             ' set.
             Dim newRow As DataRow = mDataManager.DataTableTemplateInfo.Table.NewRow()
 
-            newRow(DataTableTemplateInfo.cIndex.template_name) = QSL.LayoutName
-            newRow(DataTableTemplateInfo.cIndex.description) = QSL.LayoutDescription
+            newRow(DTTemplateInfo.cIndex.template_name) = QSL.LayoutName
+            newRow(DTTemplateInfo.cIndex.description) = QSL.LayoutDescription
 
 
-            newRow(DataTableTemplateInfo.cIndex.layout) = lc.Serialize()
-            newRow(DataTableTemplateInfo.cIndex.file_name) = QSL.LayoutFile
+            newRow(DTTemplateInfo.cIndex.template_data) = lc.Serialize()
+            newRow(DTTemplateInfo.cIndex.template_base) = QSL.LayoutFile
             'next we need to create the preview image
             Dim previewImageString As String = PreviewManager.Instance.GeneratePreviewFromBitMap(preview)
 
-            newRow(DataTableTemplateInfo.cIndex.previewImageString) = previewImageString
+            newRow(DTTemplateInfo.cIndex.preview_id) = previewImageString
             Me.mDataManager.DataTableTemplateInfo.Table.Rows.Add(newRow)
         End If
 
@@ -195,11 +196,11 @@ Public Class LayoutDesignerManager
         'update the player info to "changed"
 
         For Each playerRow As DataRow In Me.mDataManager.DataTablePlayerInfo.Table.Rows
-            ' Every player showing this layout is flagged needs_updating = 'Y'. An empty
-            ' layout_name never matches.
-            Dim tmpstr As String = CType(mDataManager.DataTablePlayerInfo.GetData(playerRow, DataTablePlayerInfo.cIndex.layout_name, ""), String)
+            ' Every player showing this layout is flagged layout_changed = 'Y'. An empty
+            ' loaded_layout never matches.
+            Dim tmpstr As String = CType(mDataManager.DataTablePlayerInfo.GetData(playerRow, DTPlayerInfo.cIndex.loaded_layout, ""), String)
             If tmpstr.Length <> 0 AndAlso tmpstr = QSL.LayoutName Then
-                Me.mDataManager.DataTablePlayerInfo.SetData(playerRow, DataTablePlayerInfo.cIndex.needs_updating, "Y"c)
+                Me.mDataManager.DataTablePlayerInfo.SetData(playerRow, DTPlayerInfo.cIndex.layout_changed, "Y"c)
             End If
         Next
 
@@ -232,7 +233,7 @@ Public Class LayoutDesignerManager
     Public Function GetAudioFileNames() As List(Of String) Implements LayoutDesigner.IQSInterface.GetAudioFileNames
         Dim lstAudioFileNames As New List(Of String)
         For Each dr As DataRow In Me.mDataManager.DataTableMusic.Table.Rows
-            Dim tmps As String = CType(Me.mDataManager.DataTableMusic.GetData(dr, DataTableMusic.cIndex.music_file_name, ""), String)
+            Dim tmps As String = CType(Me.mDataManager.DataTableMusic.GetData(dr, DTMusic.cIndex.file_name, ""), String)
             If tmps.Length <> 0 Then
                 lstAudioFileNames.Add(tmps)
             End If
@@ -244,7 +245,7 @@ Public Class LayoutDesignerManager
         Dim lstImageNames As New List(Of String)
 
         For Each dr As DataRow In Me.mDataManager.DataTableImages.Table.Rows
-            Dim tmps As String = CType(Me.mDataManager.DataTableImages.GetData(dr, DataTableImages.cIndex.image_file_name, ""), String)
+            Dim tmps As String = CType(Me.mDataManager.DataTableImages.GetData(dr, DTImages.cIndex.file_name, ""), String)
             If tmps.Length <> 0 Then
                 lstImageNames.Add(tmps)
             End If
@@ -258,7 +259,7 @@ Public Class LayoutDesignerManager
         Dim lstPlaylistNames As New List(Of String)
 
         For Each dr As DataRow In Me.mDataManager.DataTablePlaylistInfo.Table.Rows
-            Dim tmps As String = CType(Me.mDataManager.DataTablePlaylistInfo.GetData(dr, DataTablePlaylistInfo.cIndex.playlist_name, ""), String)
+            Dim tmps As String = CType(Me.mDataManager.DataTablePlaylistInfo.GetData(dr, DTPlaylistInfo.cIndex.playlist_name, ""), String)
             If tmps.Length <> 0 Then
                 lstPlaylistNames.Add(tmps)
             End If
@@ -273,7 +274,7 @@ Public Class LayoutDesignerManager
     Public Function GetVideoNames() As System.Collections.Generic.List(Of String) Implements LayoutDesigner.IQSInterface.GetVideoNames
         Dim lstVideoNames As New List(Of String)
         For Each dr As DataRow In Me.mDataManager.DataTableMedia.Table.Rows
-            Dim tmps As String = CType(Me.mDataManager.DataTableMedia.GetData(dr, DataTableMedia.cIndex.media_file_name, ""), String)
+            Dim tmps As String = CType(Me.mDataManager.DataTableMedia.GetData(dr, DTMedia.cIndex.file_name, ""), String)
             If tmps.Length <> 0 Then
                 lstVideoNames.Add(tmps)
             End If

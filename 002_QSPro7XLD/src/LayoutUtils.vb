@@ -100,7 +100,7 @@ Public Class LayoutUtils
         Dim options As New LayoutLib.WebsiteDef
 
         'get defaults
-        options.wsType = LayoutLib.WebsiteCreator.WebSiteTypes.Js
+        options.wsType = LayoutLib.WebsiteCreator.WebSiteTypes.WEBSITE_MP700
         options.SharedOverlay = True
         ' An empty basename falls back to a web-safe form of the layout name. The HTML title
         ' always uses the unchanged layout name.
@@ -189,7 +189,7 @@ Public Class LayoutUtils
         Dim options As New LayoutLib.WebsiteDef
 
         'get defaults
-        options.wsType = LayoutLib.WebsiteCreator.WebSiteTypes.Normal
+        options.wsType = LayoutLib.WebsiteCreator.WebSiteTypes.WEBSITE_NORMAL
         options.SharedOverlay = False        ' we're not in a shared zone, bootstrap is the overlay
         If basename.Length Then
             options.baseName = basename

@@ -229,30 +229,30 @@ Public Class Main
         ' Every preview path referenced by media, images, layouts and playlists is registered
         ' before Cleanup runs. A new source of previews must register above that call.
         For Each dr As DataRow In mDataManager.DataTableMedia.Table.Rows
-            previewPath = mDataManager.DataTableMedia.GetData(dr, DTMedia.cIndex.PREVIEW_PATH, "")
+            previewPath = mDataManager.DataTableMedia.GetData(dr, DTMedia.cIndex.preview_id, "")
             PreviewManager.Instance().AddPreview(previewPath)
         Next
 
         For Each dr As DataRow In mDataManager.DataTableImages.Table.Rows
-            previewPath = mDataManager.DataTableImages.GetData(dr, DTImages.cIndex.PREVIEW_PATH, "")
+            previewPath = mDataManager.DataTableImages.GetData(dr, DTImages.cIndex.preview_id, "")
             PreviewManager.Instance().AddPreview(previewPath)
         Next
 
         For Each dr As DataRow In mDataManager.DataTableTemplateInfo.Table.Rows
-            previewPath = mDataManager.DataTableTemplateInfo.GetData(dr, DTTemplateInfo.cIndex.PREVIEW_PATH, "")
+            previewPath = mDataManager.DataTableTemplateInfo.GetData(dr, DTTemplateInfo.cIndex.preview_id, "")
             PreviewManager.Instance().AddPreview(previewPath)
 
         Next
 
         Dim playlist As String
         For Each dr As DataRow In mDataManager.DataTablePlaylistInfo.Table.Rows
-            previewPath = mDataManager.DataTablePlaylistInfo.GetData(dr, DTPlaylistInfo2.cIndex.PREVIEW_PATH, "")
+            previewPath = mDataManager.DataTablePlaylistInfo.GetData(dr, DTPlaylistInfo.cIndex.preview_id, "")
             ' A playlist with no preview gets one generated. The path is then read again from the
             ' row, because the call is given only the data manager and the playlist ID.
             If (0 = previewPath.Length) Then
-                playlist = mDataManager.DataTablePlaylistInfo.GetData(dr, DTPlaylistInfo2.cIndex.ID, "")
+                playlist = mDataManager.DataTablePlaylistInfo.GetData(dr, DTPlaylistInfo.cIndex.playlist_name, "")
                 DialogPlayListEditor2.UpdatePlaylistPreview(mDataManager, playlist)
-                previewPath = mDataManager.DataTablePlaylistInfo.GetData(dr, DTPlaylistInfo2.cIndex.PREVIEW_PATH, "")
+                previewPath = mDataManager.DataTablePlaylistInfo.GetData(dr, DTPlaylistInfo.cIndex.preview_id, "")
             End If
             PreviewManager.Instance().AddPreview(previewPath)
 
@@ -290,7 +290,7 @@ Public Class Main
         m_UCVideoPanel.MediaType = UCVideoPanel.PanelMediaTypes.VideosOnly
         m_UCVideoPanel.Visible = False
         m_UCVideoPanel.btnAddFiles.Text = "Add Videos"
-        Dim dgvVideo As TorriLix.DGVVideos = New TorriLix.DGVVideos(m_UCVideoPanel.DataGridView1, mDataManager.DataTableMedia)
+        Dim dgvVideo As DGVVideos = New DGVVideos(m_UCVideoPanel.DataGridView1, mDataManager.DataTableMedia)
         m_DGVVideos = dgvVideo
         ' Each grid is undocked and anchored on all four sides, so it keeps its designer offsets
         ' inside the panel while still resizing with it.
@@ -302,7 +302,7 @@ Public Class Main
 
         m_UCPlaylistPanel = New UCPlaylistPanel
         m_UCPlaylistPanel.Visible = False
-        Dim dgvPlaylist As TorriLix.DGVPlaylists = New TorriLix.DGVPlaylists(m_UCPlaylistPanel.DataGridView1, mDataManager.DataTablePlaylistInfo)
+        Dim dgvPlaylist As DGVPlaylists = New DGVPlaylists(m_UCPlaylistPanel.DataGridView1, mDataManager.DataTablePlaylistInfo)
         m_DGVPlaylists = dgvPlaylist
         m_UCPlaylistPanel.DataGridView1.Dock = DockStyle.None
         m_UCPlaylistPanel.DataGridView1.Anchor = (AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right)
@@ -313,7 +313,7 @@ Public Class Main
         m_UCTemplatePanel = New UCTemplatePanel
         With m_UCTemplatePanel
             .Visible = False
-            Dim dgvTemplate As TorriLix.DGVTemplates = New TorriLix.DGVTemplates(.DataGridView1, mDataManager.DataTableTemplateInfo)
+            Dim dgvTemplate As DGVTemplates = New DGVTemplates(.DataGridView1, mDataManager.DataTableTemplateInfo)
             m_DGVTemplates = dgvTemplate
             .DataGridView1.Dock = DockStyle.None
             .DataGridView1.Anchor = (AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right)
@@ -327,7 +327,7 @@ Public Class Main
         m_UCImagePanel.MediaType = UCVideoPanel.PanelMediaTypes.ImagesOnly
         m_UCImagePanel.Visible = False
         m_UCImagePanel.btnAddFiles.Text = "Add Images"
-        Dim dgvImage As TorriLix.DGVImages = New TorriLix.DGVImages(m_UCImagePanel.DataGridView1, mDataManager.DataTableImages)
+        Dim dgvImage As DGVImages = New DGVImages(m_UCImagePanel.DataGridView1, mDataManager.DataTableImages)
         m_DGVImages = dgvImage
         m_UCImagePanel.DataGridView1.Dock = DockStyle.None
         m_UCImagePanel.DataGridView1.Anchor = (AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right)
@@ -338,7 +338,7 @@ Public Class Main
         m_UCChannelPanel = New UCChannel
         With m_UCChannelPanel
             .Visible = False
-            Dim dgvChannel As TorriLix.DGVChannels = New TorriLix.DGVChannels(.DataGridView1, mDataManager.DataTableChannelInfo)
+            Dim dgvChannel As DGVChannels = New DGVChannels(.DataGridView1, mDataManager.DataTableChannelInfo)
             m_DGVChannel = dgvChannel
             .DataGridView1.Dock = DockStyle.None
             .DataGridView1.Anchor = (AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right)
@@ -362,7 +362,7 @@ Public Class Main
         m_UCMusicPanel.MediaType = UCVideoPanel.PanelMediaTypes.MusicOnly
         m_UCMusicPanel.Visible = False
         m_UCMusicPanel.btnAddFiles.Text = "Add MP3 Files"
-        Dim dgvMusic As TorriLix.DGVMusic = New TorriLix.DGVMusic(m_UCMusicPanel.DataGridView1, mDataManager.DataTableMusic)
+        Dim dgvMusic As DGVMusic = New DGVMusic(m_UCMusicPanel.DataGridView1, mDataManager.DataTableMusic)
         m_DGVMusic = dgvMusic
         m_UCMusicPanel.DataGridView1.Dock = DockStyle.None
         m_UCMusicPanel.DataGridView1.Anchor = (AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right)
@@ -1061,17 +1061,17 @@ Public Class Main
         For Each dr As DataRow In lst
 
             For Each drtmp In mDataManager.DataTablePlayerInfo.Table.Rows
-                template_id = mDataManager.DataTablePlayerInfo.GetData(drtmp, DTPlayerInfo.cIndex.TEMPLATE_ID, "")
+                template_id = mDataManager.DataTablePlayerInfo.GetData(drtmp, DTPlayerInfo.cIndex.loaded_layout, "")
 
-                ' Every player row whose TEMPLATE_ID equals a deleted template's ID gets
-                ' T_COMMITTED set to 'Y'. An empty TEMPLATE_ID never matches.
-                If (template_id.Length AndAlso (template_id = mDataManager.DataTableTemplateInfo.GetData(dr, DTTemplateInfo.cIndex.ID, ""))) Then
-                    mDataManager.DataTablePlayerInfo.SetData(drtmp, DTPlayerInfo.cIndex.T_COMMITTED, "Y"c)
+                ' Every player row whose loaded_layout equals a deleted template's name gets
+                ' layout_changed set to 'Y'. An empty loaded_layout never matches.
+                If (template_id.Length AndAlso (template_id = mDataManager.DataTableTemplateInfo.GetData(dr, DTTemplateInfo.cIndex.template_name, ""))) Then
+                    mDataManager.DataTablePlayerInfo.SetData(drtmp, DTPlayerInfo.cIndex.layout_changed, "Y"c)
                 End If
             Next
 
-            fn = mDataManager.DataTableTemplateInfo.GetData(dr, DTTemplateInfo.cIndex.TEMPLATE_PATH, "")
-            ' A TEMPLATE_PATH starting with "<?xml" holds the layout inline rather than a file
+            fn = mDataManager.DataTableTemplateInfo.GetData(dr, DTTemplateInfo.cIndex.template_base, "")
+            ' A template_base starting with "<?xml" holds the layout inline rather than a file
             ' name, so there is no file to remove. Errors while deleting a file are ignored.
             If (Not fn.StartsWith("<?xml")) Then
                 Try
@@ -1771,16 +1771,16 @@ Public Class Main
         For Each dr As DataRow In dt.Table.Rows
 
             ' A project that deserializes to Nothing leaves its row in the old table untouched.
-            Dim wlProj As WebLoaderProject = WebLoaderProject.DeSerialize(dt.GetData(dr, DTScheduleInfo.cIndex.WEBLOADER_PROJECT, ""))
+            Dim wlProj As WebLoaderProject = WebLoaderProject.DeSerialize(dt.GetData(dr, DTScheduleInfo.cIndex.schedule_data, ""))
             If (Not IsNothing(wlProj)) Then
                 Dim wlProj2 As WebLoaderProject2
                 wlProj2 = WebLoaderProject2.ConvertFromObsoleteWebLoaderProject(wlProj)
 
                 Dim dr2 As DataRow = dt2.Table.NewRow()
-                dr2(DTScheduleInfo2.cIndex.ID) = dt.GetData(dr, DTScheduleInfo.cIndex.ID, "")
-                dr2(DTScheduleInfo2.cIndex.NAME) = dt.GetData(dr, DTScheduleInfo.cIndex.NAME, "")
+                dr2(DTScheduleInfo2.cIndex.schedule_name) = dt.GetData(dr, DTScheduleInfo.cIndex.schedule_name, "")
+                dr2(DTScheduleInfo2.cIndex.description) = dt.GetData(dr, DTScheduleInfo.cIndex.description, "")
 
-                dr2(DTScheduleInfo2.cIndex.WEBLOADER_PROJECT) = wlProj2.Serialize()
+                dr2(DTScheduleInfo2.cIndex.schedule_data) = wlProj2.Serialize()
                 ' An exception from Add or the write skips only this row. The old row is deleted
                 ' even if the copy failed, so a schedule that fails to copy is not retried on the
                 ' next start.
@@ -1843,8 +1843,8 @@ Public Class Main
 
             If (Not existingList.Contains(gname)) Then
                 dr = dt.Table.NewRow()
-                dt.SetData(dr, DTGroupInfo.cIndex.NAME, gname)
-                dt.SetData(dr, DTGroupInfo.cIndex.DESC, "")
+                dt.SetData(dr, DTGroupInfo.cIndex.group_name, gname)
+                dt.SetData(dr, DTGroupInfo.cIndex.description, "")
                 Try
                     dt.Table.Rows.Add(dr)
                     dt.ApplyChangesToDB(errMsg)
@@ -1870,7 +1870,7 @@ Public Class Main
                     If (IsNothing(dr2)) Then
                         dr2 = groupsTable.Table.NewRow()
                         groupsTable.SetData(dr2, DTGroups.cIndex.GROUP_NAME, gname)
-                        groupsTable.SetData(dr2, DTGroups.cIndex.MAC_ADDR, p.MACAddress)
+                        groupsTable.SetData(dr2, DTGroups.cIndex.player_id, p.MACAddress)
                         Try
                             groupsTable.Table.Rows.Add(dr2)
                             groupsTable.ApplyChangesToDB(errMsg)
@@ -1986,7 +1986,7 @@ Public Class Main
             ' The MACs are collected before Delete, because a deleted row's fields can no longer
             ' be read.
             For Each dr As DataRow In drlist
-                plystrs.Add(dr.Item(DTGroups.cIndex.MAC_ADDR))
+                plystrs.Add(dr.Item(DTGroups.cIndex.player_id))
                 dr.Delete()
             Next
             Try
@@ -2046,7 +2046,7 @@ Public Class Main
         If (Windows.Forms.DialogResult.OK = DialogNewGroup.RunDialog(currList, groupName, desc, False)) Then
             dr = dtgi.Table.Rows.Find(groupName)
             If Not IsNothing(dr) Then
-                dtgi.SetData(dr, DTGroupInfo.cIndex.DESC, desc)
+                dtgi.SetData(dr, DTGroupInfo.cIndex.description, desc)
                 Try
                     dtgi.ApplyChangesToDB(errMsg)
                 Catch ex As Exception
@@ -2060,8 +2060,8 @@ Public Class Main
                     ' Rename: the group info row is updated and written first. Its membership
                     ' rows, which are found by the old name, are then moved to the new name in
                     ' column 0.
-                    dtgi.SetData(dr, DTGroupInfo.cIndex.NAME, groupName)
-                    dtgi.SetData(dr, DTGroupInfo.cIndex.DESC, desc)
+                    dtgi.SetData(dr, DTGroupInfo.cIndex.group_name, groupName)
+                    dtgi.SetData(dr, DTGroupInfo.cIndex.description, desc)
                     Try
                         dtgi.ApplyChangesToDB(errMsg)
                     Catch ex As Exception
@@ -2106,7 +2106,7 @@ Public Class Main
         For Each dr As DataRow In dtginfo.Table.Rows
             Dim gname As String = dr.Item(0)
             retlist.Add(PlayerDGVObj.CreateGroup(gname, dr.Item(1)))
-            Dim drlist() As DataRow = dtg.Table.Select(String.Format("[{0}]='{1}'", DTGroupInfo.cIndex.NAME.ToString, Util.EscapeFilterValue(gname, True)))
+            Dim drlist() As DataRow = dtg.Table.Select(String.Format("[{0}]='{1}'", DTGroupInfo.cIndex.group_name.ToString, Util.EscapeFilterValue(gname, True)))
             For Each drr As DataRow In drlist
                 ' GetPlayerObj returns an object with an empty MAC for an unknown address, so
                 ' memberships left over from deleted players are skipped. A player with an empty
@@ -2152,8 +2152,8 @@ Public Class Main
         Dim descEditable As Boolean = True
         If (Windows.Forms.DialogResult.OK = DialogNewGroup.RunDialog(currList, gname, desc, descEditable)) Then
             Dim dr As DataRow = dt.Table.NewRow()
-            dt.SetData(dr, DTGroupInfo.cIndex.NAME, gname)
-            dt.SetData(dr, DTGroupInfo.cIndex.DESC, desc)
+            dt.SetData(dr, DTGroupInfo.cIndex.group_name, gname)
+            dt.SetData(dr, DTGroupInfo.cIndex.description, desc)
             Try
                 dt.Table.Rows.Add(dr)
                 dt.ApplyChangesToDB(errMsg)

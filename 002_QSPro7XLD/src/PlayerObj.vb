@@ -357,6 +357,18 @@ Public Class PlayerObj
     Public Const FORMAT_MAC_NAME_ONLY As Integer = 4
     Public Const FORMAT_IP_MAC_NAME As Integer = 5
 
+    ''' <summary>
+    ''' The player list display modes kept in My.Settings.PlayerNameFormat; each value is the
+    ''' FORMAT_* code of the same layout.
+    ''' </summary>
+    Public Enum PlayerNameFormat
+        LABEL_AND_IP = FORMAT_NAME_AND_IP
+        LABEL_ONLY = FORMAT_NAME_ONLY
+        IP_ONLY = FORMAT_IP_ONLY
+        LABEL_AND_MAC = FORMAT_MAC_NAME_ONLY
+        LABEL_IP_MAC = FORMAT_IP_MAC_NAME
+    End Enum
+
     Private m_ToStringFormat As Integer
     Private m_IpAddress As String = ""
     Private m_PlayerName As String = ""

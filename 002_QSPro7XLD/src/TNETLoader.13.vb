@@ -673,6 +673,14 @@ Partial Public Class TNETLoader
         Public modulatorSettings As String = ""
     End Class
     Public Class args_set_browser_resolution
+        ''' <summary>
+        ''' Browser resolution codes; the same numbers GetBrowserResolutionText in DialogSetVideoOutput reads.
+        ''' </summary>
+        Public Enum SetVals
+            R1024x768 = 0
+            R1366x768 = 1
+            R1920x1080 = 2
+        End Enum
         Public players As List(Of PlayerObj)
         Public NewBrowserResolution As Integer
         Public bReboot As Boolean = True
@@ -735,7 +743,7 @@ Partial Public Class TNETLoader
         ''' <summary>
         ''' This constructor leaves CommandName as "unknown" and Tag as Nothing.
         ''' </summary>
-        Public Sub New(ByVal errCount As Integer, ByVal iscanceled As Boolean)
+        Public Sub New(Optional ByVal errCount As Integer = 0, Optional ByVal iscanceled As Boolean = False)
             errorCount = errCount
             Canceled = iscanceled
         End Sub

@@ -518,7 +518,7 @@ Partial Public Class TNETLoader
         RaiseTLEvent(eparms.et, eparms.po, eparms.msg, eparms.EventData)
     End Sub
 
-    Private Sub RaiseTLEvent(ByVal et As TLEventType, ByVal po As PlayerObj, ByVal msg As String, ByVal EventData As Object)
+    Private Sub RaiseTLEvent(ByVal et As TLEventType, Optional ByVal po As PlayerObj = Nothing, Optional ByVal msg As String = "", Optional ByVal EventData As Object = Nothing)
         Dim tle As New TLEventObj
 
         Dim ts As DateTime = Now

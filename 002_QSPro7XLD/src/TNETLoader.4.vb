@@ -38,9 +38,9 @@ Partial Public Class TNETLoader
 
             'set the proper activeMedia
             If (bSetHddDev = True) Then
-                result = Commander.SNMP.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".media.activeMedia.0"), p.IPAddress, 161, "public", 3, ISNMPCommander.Type.INT)
+                result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.activeMedia.0"), p.IPAddress, 161, "public", 3, ISNMPCommander.Type.INT)
             Else
-                result = Commander.SNMP.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".media.activeMedia.0"), p.IPAddress, 161, "public", 2, ISNMPCommander.Type.INT)
+                result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.activeMedia.0"), p.IPAddress, 161, "public", 2, ISNMPCommander.Type.INT)
             End If
 
             If result.snmpError = True Then
@@ -51,7 +51,7 @@ Partial Public Class TNETLoader
             ' fileTypeIndex is set to 0 even when the list has no video files, and a failure here
             ' aborts the whole delete. The later passes set their index only when a file of their
             ' type is found.
-            result = Commander.SNMP.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".media.fileTypeIndex.0"), p.IPAddress, 161, "public", "0", ISNMPCommander.Type.INT)
+            result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.fileTypeIndex.0"), p.IPAddress, 161, "public", "0", ISNMPCommander.Type.INT)
             If (result.snmpError = True) Then
                 RaiseTLEvent(TLEventType.ETError, p, "ERROR: Failed to set fileTypeIndex", Nothing)
                 RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Completed delete files" + vbNewLine, New CompleteStatus(1, False))
@@ -70,7 +70,7 @@ Partial Public Class TNETLoader
                 Dim intTag As Integer = Convert.ToInt32(sfi.Tag)
                 If (intTag = 0) Then
                     Dim filename As String = sfi.Name
-                    result = Commander.SNMP.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".media.deleteMediaFile.0"), p.IPAddress, 161, "public", filename, ISNMPCommander.Type.STR)
+                    result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.deleteMediaFile.0"), p.IPAddress, 161, "public", filename, ISNMPCommander.Type.STR)
                     If (result.snmpError = True) Then
                         RaiseTLEvent(TLEventType.ETError, p, "deleteMediaFile failed for " + sfi.Name, Nothing)
                         Dim tmp As New SmartFileItem(sfi.Name, sfi.Size)
@@ -107,7 +107,7 @@ Partial Public Class TNETLoader
                     ' set.
                     If (bxIdx = True) Then
                         bxIdx = False
-                        result = Commander.SNMP.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".media.fileTypeIndex.0"), p.IPAddress, 161, "public", "4", ISNMPCommander.Type.INT)
+                        result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.fileTypeIndex.0"), p.IPAddress, 161, "public", "4", ISNMPCommander.Type.INT)
                         If (result.snmpError = True) Then
                             RaiseTLEvent(TLEventType.ETError, p, "ERROR: Failed to set fileTypeIndex", Nothing)
                             RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Completed delete files" + vbNewLine, New CompleteStatus(1, False))
@@ -117,7 +117,7 @@ Partial Public Class TNETLoader
                             Return
                         End If
                     End If
-                    result = Commander.SNMP.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".media.deleteMediaFile.0"), p.IPAddress, 161, "public", filename, ISNMPCommander.Type.STR)
+                    result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.deleteMediaFile.0"), p.IPAddress, 161, "public", filename, ISNMPCommander.Type.STR)
 
                     If (result.snmpError = True) Then
                         RaiseTLEvent(TLEventType.ETError, p, "deleteMediaFile failed for " + sfi.Name, Nothing)
@@ -145,7 +145,7 @@ Partial Public Class TNETLoader
                 If (intTag = 2) Then
                     If (bxIdx = True) Then
                         bxIdx = False
-                        result = Commander.SNMP.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".media.fileTypeIndex.0"), p.IPAddress, 161, "public", "2", ISNMPCommander.Type.INT)
+                        result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.fileTypeIndex.0"), p.IPAddress, 161, "public", "2", ISNMPCommander.Type.INT)
                         If (result.snmpError = True) Then
                             RaiseTLEvent(TLEventType.ETError, p, "ERROR: Failed to set fileTypeIndex", Nothing)
                             RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Completed delete files" + vbNewLine, New CompleteStatus(1, False))
@@ -155,7 +155,7 @@ Partial Public Class TNETLoader
                             Return
                         End If
                     End If
-                    result = Commander.SNMP.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".media.deleteMediaFile.0"), p.IPAddress, 161, "public", filename, ISNMPCommander.Type.STR)
+                    result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.deleteMediaFile.0"), p.IPAddress, 161, "public", filename, ISNMPCommander.Type.STR)
 
                     If (result.snmpError = True) Then
                         RaiseTLEvent(TLEventType.ETError, p, "deleteMediaFile failed for " + sfi.Name, Nothing)
@@ -183,7 +183,7 @@ Partial Public Class TNETLoader
                 If (intTag = 1) Then
                     If (bxIdx = True) Then
                         bxIdx = False
-                        result = Commander.SNMP.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".media.fileTypeIndex.0"), p.IPAddress, 161, "public", 1, ISNMPCommander.Type.INT)
+                        result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.fileTypeIndex.0"), p.IPAddress, 161, "public", 1, ISNMPCommander.Type.INT)
                         If (result.snmpError = True) Then
                             RaiseTLEvent(TLEventType.ETError, p, "ERROR: Failed to set fileTypeIndex", Nothing)
                             RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Completed delete files" + vbNewLine, New CompleteStatus(1, False))
@@ -193,7 +193,7 @@ Partial Public Class TNETLoader
                             Return
                         End If
                     End If
-                    result = Commander.SNMP.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".media.deleteMediaFile.0"), p.IPAddress, 161, "public", filename, ISNMPCommander.Type.STR)
+                    result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.deleteMediaFile.0"), p.IPAddress, 161, "public", filename, ISNMPCommander.Type.STR)
 
                     If (result.snmpError = True) Then
                         RaiseTLEvent(TLEventType.ETError, p, "deleteMediaFile failed for " + sfi.Name, Nothing)
@@ -222,7 +222,7 @@ Partial Public Class TNETLoader
                 If (intTag = 3) Then
                     If (bxIdx = True) Then
                         bxIdx = False
-                        result = Commander.SNMP.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".media.fileTypeIndex.0"), p.IPAddress, 161, "public", 3, ISNMPCommander.Type.INT)
+                        result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.fileTypeIndex.0"), p.IPAddress, 161, "public", 3, ISNMPCommander.Type.INT)
                         If (result.snmpError = True) Then
                             RaiseTLEvent(TLEventType.ETError, p, "ERROR: Failed to set fileTypeIndex", Nothing)
                             RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Completed delete files" + vbNewLine, New CompleteStatus(1, False))
@@ -232,7 +232,7 @@ Partial Public Class TNETLoader
                             Return
                         End If
                     End If
-                    result = Commander.SNMP.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".media.deleteMediaFile.0"), p.IPAddress, 161, "public", filename, ISNMPCommander.Type.STR)
+                    result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.deleteMediaFile.0"), p.IPAddress, 161, "public", filename, ISNMPCommander.Type.STR)
 
                     If (result.snmpError = True) Then
                         RaiseTLEvent(TLEventType.ETError, p, "deleteMediaFile failed for " + sfi.Name, Nothing)
@@ -308,7 +308,7 @@ Partial Public Class TNETLoader
                         If (ping_ok = True) Then
 
                             'determine if playing a browser file
-                            Dim result As SNMPResult = Me.Commander.SNMP.SNMPGet("{0}{1}".format(AppConfiguration.OIDPrefix, ".player.currentItemBeingPlayed.0"), player.IPAddress, 161, "public")
+                            Dim result As SNMPResult = Me.Commander.SNMP.SNMPGet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".player.currentItemBeingPlayed.0"), player.IPAddress, 161, "public")
                             ' A failed SNMP query is reported as PSNoComm, the same as a failed
                             ' ping, even though the player answered the ping.
                             If (result.snmpError = True) Then
@@ -359,7 +359,7 @@ Partial Public Class TNETLoader
                                         status.VideoFile = itemData.ItemName
                                     ElseIf (code = "PlayingAudioFile") Then
                                         status.VideoPlaying = True
-                                        status.VideoFile = "{0} : audio file".format(itemData.ItemName)
+                                        status.VideoFile = String.Format("{0} : audio file", itemData.ItemName)
                                     ElseIf (code = "PlayingTuner") Then
                                         status.VideoPlaying = True
                                         status.VideoFile = itemData.ItemName
@@ -467,7 +467,7 @@ Partial Public Class TNETLoader
         Me.StartHttpServer(redirector, cfg.serverPort)
 
         Dim remoteXappFile As String = URL + "/" + infile
-        Dim args As String = "xmCommand:LOAD_XAPP({0})".format(remoteXappFile)
+        Dim args As String = String.Format("xmCommand:LOAD_XAPP({0})", remoteXappFile)
         Dim RetVal As Boolean = XAPPManagerComm.SendCommand(p.IPAddress, args, XAPPFileName, outfile, 12889)
         If (RetVal = False) Then
             RaiseTLEvent(TLEventType.ETError, p, "ERROR: Failed to set system command" + vbNewLine, Nothing)
@@ -502,7 +502,7 @@ Partial Public Class TNETLoader
         Thread.Sleep(2000)
         ' By this point errors is always 0, so a failed reboot alone turns the result into a
         ' failure even though the package loaded.
-        If (snmpCommander.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".system.rebootSystem.0"), p.IPAddress, 161, "public", 1, PlayerMP7XX.ISNMPCommander.Type.INT).snmpError = True) Then
+        If (snmpCommander.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".system.rebootSystem.0"), p.IPAddress, 161, "public", 1, PlayerMP7XX.ISNMPCommander.Type.INT).snmpError = True) Then
             errors += 1
             RaiseTLEvent(TLEventType.ETError, p, "Failed to reboot player " + p.PlayerName + "(" + p.IPAddress + ")", Nothing)
         End If
@@ -539,7 +539,7 @@ Partial Public Class TNETLoader
         RaiseTLEvent(TLEventType.ETMessage, p, "Rebooting player, please wait 30 to 45 seconds", Nothing)
         'reboot
         Thread.Sleep(3000)
-        If (snmpCommander.SNMPSet("{0}{1}".format(AppConfiguration.OIDPrefix, ".system.rebootSystem.0"), p.IPAddress, 161, "public", 1, PlayerMP7XX.ISNMPCommander.Type.INT).snmpError = True) Then
+        If (snmpCommander.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".system.rebootSystem.0"), p.IPAddress, 161, "public", 1, PlayerMP7XX.ISNMPCommander.Type.INT).snmpError = True) Then
             errors += 1
             RaiseTLEvent(TLEventType.ETError, p, "Failed to reboot player " + p.PlayerName + "(" + p.IPAddress + ")", Nothing)
         End If
@@ -557,7 +557,7 @@ Partial Public Class TNETLoader
     ''' alone. elist must not be Nothing.
     ''' </summary>
     Private Sub RaiseTLErrorEvent(ByVal p As PlayerObj, ByVal errmsg As String, ByRef elist As List(Of String))
-        elist.Add("{0}: {1}".format(p.PlayerName, errmsg))
+        elist.Add(String.Format("{0}: {1}", p.PlayerName, errmsg))
         RaiseTLEvent(TLEventType.ETError, p, errmsg, Nothing)
     End Sub
 

@@ -251,10 +251,9 @@ Partial Public Class TNETLoader
                         If p.PlayList.PlayList.Count <> 0 Then
                             lzv.PlaylistName = p.PlayList.PlayListName
                             If bUseHDD Then
-                                lzv.StorageDevicesToSearch.Add(LayoutLib.LZVideoMP700.MP7XXStorageDevice.HDD)
-                                lzv.StorageDevicesToSearch.Add(LayoutLib.LZVideoMP700.MP7XXStorageDevice.SDMemoryCard)
-                                lzv.StorageDevicesToSearch.Add(LayoutLib.LZVideoMP700.MP7XXStorageDevice.USBMemoryStick)
-                                lzv.StorageDevicesToSearch.Add(LayoutLib.LZVideoMP700.MP7XXStorageDevice.NAS)
+                                lzv.StorageDevicesToSearch.Add(LayoutLib.LZVideoMP700.MP7XXStorageDevice.HARD_DRIVE)
+                                lzv.StorageDevicesToSearch.Add(LayoutLib.LZVideoMP700.MP7XXStorageDevice.SD_CARD)
+                                lzv.StorageDevicesToSearch.Add(LayoutLib.LZVideoMP700.MP7XXStorageDevice.USB)
                             End If
                         Else
                             lzv.PlaylistName = ""

@@ -100,11 +100,11 @@ Public Class UCDailyScheduleList
     Private Function RowToDailyItem(ByVal row As DataRow) As DailyItem
         Dim di As New DailyItem
 
-        di.schedule_type = mDT.GetData(row, DTDailySchedules.FN.SCHEDULE_TYPE, Nothing)
-        di.start_time = mDT.GetData(row, DTDailySchedules.FN.START_TIME, Nothing)
-        di.playlist_name = mDT.GetData(row, DTDailySchedules.FN.PLAYLIST_NAME, Nothing)
-        di.layout_name = mDT.GetData(row, DTDailySchedules.FN.LAYOUT_NAME, Nothing)
-        di.schedule_type = mDT.GetData(row, DTDailySchedules.FN.SCHEDULE_TYPE, Nothing)
+        di.schedule_type = mDT.GetData(row, DTDailySchedules.cIndex.SCHEDULE_TYPE, Nothing)
+        di.start_time = mDT.GetData(row, DTDailySchedules.cIndex.START_TIME, Nothing)
+        di.playlist_name = mDT.GetData(row, DTDailySchedules.cIndex.PLAYLIST_NAME, Nothing)
+        di.layout_name = mDT.GetData(row, DTDailySchedules.cIndex.LAYOUT_NAME, Nothing)
+        di.schedule_type = mDT.GetData(row, DTDailySchedules.cIndex.SCHEDULE_TYPE, Nothing)
 
         Return di
     End Function
@@ -119,10 +119,10 @@ Public Class UCDailyScheduleList
     End Sub
 
     Private Function SetScheduleRow(ByRef row As DataRow, ByVal di As DailyItem) As DataRow
-        mDT.SetData(row, DTDailySchedules.FN.SCHEDULE_TYPE, di.schedule_type)
-        mDT.SetData(row, DTDailySchedules.FN.PLAYLIST_NAME, di.playlist_name)
-        mDT.SetData(row, DTDailySchedules.FN.LAYOUT_NAME, di.layout_name)
-        mDT.SetData(row, DTDailySchedules.FN.START_TIME, di.start_time)
+        mDT.SetData(row, DTDailySchedules.cIndex.SCHEDULE_TYPE, di.schedule_type)
+        mDT.SetData(row, DTDailySchedules.cIndex.PLAYLIST_NAME, di.playlist_name)
+        mDT.SetData(row, DTDailySchedules.cIndex.LAYOUT_NAME, di.layout_name)
+        mDT.SetData(row, DTDailySchedules.cIndex.START_TIME, di.start_time)
         Return row
     End Function
 

@@ -20,8 +20,8 @@ Public Class UCPlayerMain
     End Sub
 
     Private Sub btnLoadPlayer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLoadPlayer.Click
-        Dim lst As List(Of Dorsatia.QSPro.PlayerObj) = UcPlayerTable1.GetSelectedPlayers()
-        Dim ptnet As New Dorsatia.QSPro.PlayerTNET300()
+        Dim lst As List(Of PlayerObj) = UcPlayerTable1.GetSelectedPlayers()
+        Dim ptnet As New PlayerTNET300()
         ptnet.Initialize("", CInt(My.Settings.httpServerPort))
 
         Dim plName As String = GetPLNameFromFriendlyName(cboxPlaylist.Text)
@@ -33,19 +33,19 @@ Public Class UCPlayerMain
 
     Private Sub btnPlayerStatus_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPlayerStatus.Click
         ' Only the active player is used, not the selection in the table.
-        Dim pobj As Dorsatia.QSPro.PlayerObj = PlayerDataObj.Instance().GetPlayerObj(mActiveMacAddr)
-        Dim ptnet As New Dorsatia.QSPro.PlayerTNET300()
+        Dim pobj As PlayerObj = PlayerDataObj.Instance().GetPlayerObj(mActiveMacAddr)
+        Dim ptnet As New PlayerTNET300()
         ptnet.FileManager(pobj)
     End Sub
 
     Private Sub btnStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStop.Click
-        Dim lst As List(Of Dorsatia.QSPro.PlayerObj) = UcPlayerTable1.GetSelectedPlayers()
-        Dim ptnet As New Dorsatia.QSPro.PlayerTNET300()
+        Dim lst As List(Of PlayerObj) = UcPlayerTable1.GetSelectedPlayers()
+        Dim ptnet As New PlayerTNET300()
         ptnet.Initialize("", CInt(My.Settings.httpServerPort))
         ptnet.StopPlayer(lst)
     End Sub
 
-    Public Sub InitializePanel(ByVal dm As Dorsatia.QSPro.DataManagerQS)
+    Public Sub InitializePanel(ByVal dm As DataManagerQS)
         ' The 160 by 90 size gives the Fullscreen entry a 16:9 preview.
         Dim gp As New LayoutLib.LayoutGraphicsPanel(160, 90)
         ' This must be built before TemplateInfoTableChanged runs below. The Fullscreen entry
@@ -405,7 +405,7 @@ Public Class UCPlayerMain
     End Sub
 
     Private Sub btnLoadedSchedule_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLoadedSchedule.Click
-        Dim lst As List(Of Dorsatia.QSPro.PlayerObj) = UcPlayerTable1.GetSelectedPlayers()
+        Dim lst As List(Of PlayerObj) = UcPlayerTable1.GetSelectedPlayers()
         Dim sel As CBoxItem = CType(cbSchedules.SelectedItem, CBoxItem)
         ' The message stops LoadSchedule from being called with no schedule name.
         If IsNothing(sel) Then
@@ -414,14 +414,14 @@ Public Class UCPlayerMain
         End If
 
         Dim ScheduleName As String = sel.Name
-        Dim ptnet As New Dorsatia.QSPro.PlayerTNET300()
+        Dim ptnet As New PlayerTNET300()
         ptnet.Initialize("", CInt(My.Settings.httpServerPort))
         ptnet.LoadSchedule(lst, ScheduleName)
     End Sub
 
     Private Sub btnStopScheduler_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStopScheduler.Click
-        Dim lst As List(Of Dorsatia.QSPro.PlayerObj) = UcPlayerTable1.GetSelectedPlayers()
-        Dim ptnet As New Dorsatia.QSPro.PlayerTNET300()
+        Dim lst As List(Of PlayerObj) = UcPlayerTable1.GetSelectedPlayers()
+        Dim ptnet As New PlayerTNET300()
         ptnet.Initialize("", CInt(My.Settings.httpServerPort))
         ptnet.StopScheduler(lst)
     End Sub

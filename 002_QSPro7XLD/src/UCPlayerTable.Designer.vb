@@ -79,7 +79,26 @@ Partial Class UCPlayerTable
         '
         'ImageList1
         '
-        Me.ImageList1.ImageStream = CType(resources.GetObject("ImageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images0"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images1"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images2"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images3"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images4"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images5"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images6"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images7"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images8"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images9"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images10"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images11"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images12"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images13"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images14"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images15"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images16"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images17"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images18"), System.Drawing.Image))
+        Me.ImageList1.Images.Add(CType(resources.GetObject("ImageList1.Images19"), System.Drawing.Image))
         Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
         Me.ImageList1.Images.SetKeyName(0, "BD14691_.GIF")
         Me.ImageList1.Images.SetKeyName(1, "Folderclosed.gif")

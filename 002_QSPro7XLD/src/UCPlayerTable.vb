@@ -149,7 +149,7 @@ Public Class UCPlayerTable
                 Next
             End If
 
-            Dim playerDgvObj = PlayerDGVObj.CreateGroupedPlayer(ALL_PLAYERS_GROUP_NAME, imgIndex, plyrLabel, player.MACAddress, player.IPAddress)
+            Dim playerDgvObj As PlayerDGVObj = PlayerDGVObj.CreateGroupedPlayer(ALL_PLAYERS_GROUP_NAME, imgIndex, plyrLabel, player.MACAddress, player.IPAddress)
             myList.Add(playerDgvObj)
         Next
 
@@ -1038,7 +1038,7 @@ Public Class UCPlayerTable
 
             If Not existingList.Contains(pobj.MACAddress) Then
 
-                Dim playerDgvObj = PlayerDGVObj.CreateGroupedPlayer(groupName, imgIndex, plyrLabel, pobj.MACAddress, pobj.IPAddress)
+                Dim playerDgvObj As PlayerDGVObj = PlayerDGVObj.CreateGroupedPlayer(groupName, imgIndex, plyrLabel, pobj.MACAddress, pobj.IPAddress)
                 myList.Add(playerDgvObj)
 
                 bChanged = True
@@ -1587,7 +1587,7 @@ Public Class UCPlayerTable
             ' here.
             UdpateGroupPlayers(player.MACAddress, player.PlayerName, imgIndex)
 
-            Dim playerDgvObj = PlayerDGVObj.CreateGroupedPlayer(ALL_PLAYERS_GROUP_NAME, imgIndex, plyrLabel, player.MACAddress, player.IPAddress)
+            Dim playerDgvObj As PlayerDGVObj = PlayerDGVObj.CreateGroupedPlayer(ALL_PLAYERS_GROUP_NAME, imgIndex, plyrLabel, player.MACAddress, player.IPAddress)
             myList.Add(playerDgvObj)
         Next
 
