@@ -21,8 +21,8 @@ Public Class DGVChannels
         ' Must match the TableName set in DTChannelInfo.
         Dim tbl As String = "tbl_channel_info"
         Dim path As String = Application.StartupPath
-        Dim f_delete As String = path & "\Img\delete_icon.png"
-        Dim f_edit As String = path & "\Img\edit_icon.png"
+        Dim f_delete As String = path & "/Img/delete_icon.png"
+        Dim f_edit As String = path & "/Img/edit_icon.png"
 
         ' A missing icon file throws here, so the grid cannot be built without the Img folder.
         deleteImage = ScaleImage(0.7, New Bitmap(f_delete))

@@ -37,9 +37,9 @@ Public Class DGVDailySchedules
 
         'Load images
         Dim appPath As String = Application.StartupPath()
-        Dim dbusyImgPath As String = appPath & "\Img\delete_icon.png"
-        Dim ebusyImgPath As String = appPath & "\Img\edit_icon.png"
-        Dim copyImgPath As String = appPath & "\Img\copy_icon.png"
+        Dim dbusyImgPath As String = appPath & "/Img/delete_icon.png"
+        Dim ebusyImgPath As String = appPath & "/Img/edit_icon.png"
+        Dim copyImgPath As String = appPath & "/Img/copy_icon.png"
 
         ' New Bitmap throws if an icon file is missing under Img, so construction fails.
         deleteImage = Util.ScaleImage(0.7F, New Bitmap(dbusyImgPath))

@@ -32,11 +32,11 @@ Public Class DGVPlaylists
         Dim ApplicationStartupPath As String = Application.StartupPath
 
         ' Delete Image
-        Dim deleteImageFilePath As String = ApplicationStartupPath & "\Img\delete_icon.png"
+        Dim deleteImageFilePath As String = ApplicationStartupPath & "/Img/delete_icon.png"
         ' Edit Image
-        Dim editImageFilePath As String = ApplicationStartupPath & "\Img\edit_icon.png"
+        Dim editImageFilePath As String = ApplicationStartupPath & "/Img/edit_icon.png"
         ' Copy Image
-        Dim copyImageFilePath As String = ApplicationStartupPath & "\Img\copy_icon.png"
+        Dim copyImageFilePath As String = ApplicationStartupPath & "/Img/copy_icon.png"
 
         'Scale images
         deleteImage = DGVPlaylists.ScaleImage(0.7F, New Bitmap(deleteImageFilePath))
@@ -65,7 +65,7 @@ Public Class DGVPlaylists
         AddHandler DGV.CellClick, AddressOf dgv_CellClick
 
         'No Preview Image
-        Dim noPreviewImageFilePath As String = ApplicationStartupPath & "\Img\noPLpreview.jpg"
+        Dim noPreviewImageFilePath As String = ApplicationStartupPath & "/Img/noPLpreview.jpg"
         noPreviewImage = New Bitmap(noPreviewImageFilePath)
 
         ' noPreviewImage is loaded before this handler is attached, so formatting never finds it

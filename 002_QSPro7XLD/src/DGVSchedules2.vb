@@ -28,9 +28,9 @@ Public Class DGVSchedules2
 
         'Load images
         Dim appPath As String = Application.StartupPath()
-        Dim dbusyImgPath As String = appPath & "\Img\delete_icon.png"
-        Dim ebusyImgPath As String = appPath & "\Img\edit_icon.png"
-        Dim copyImgPath As String = appPath & "\Img\copy_icon.png"
+        Dim dbusyImgPath As String = appPath & "/Img/delete_icon.png"
+        Dim ebusyImgPath As String = appPath & "/Img/edit_icon.png"
+        Dim copyImgPath As String = appPath & "/Img/copy_icon.png"
 
         deleteImage = Util.ScaleImage(0.7F, New Bitmap(dbusyImgPath))
         editImage = Util.ScaleImage(0.7F, New Bitmap(ebusyImgPath))

@@ -30,11 +30,11 @@ Public Class DGVTemplates
         Dim tbl As String = "tbl_template"
         Dim ApplicationStartupPath As String = Application.StartupPath
         ' Delete Image
-        Dim deleteImageFilePath As String = ApplicationStartupPath & "\Img\delete_icon.png"
+        Dim deleteImageFilePath As String = ApplicationStartupPath & "/Img/delete_icon.png"
         ' Edit Image
-        Dim editImageFilePath As String = ApplicationStartupPath & "\Img\edit_icon.png"
+        Dim editImageFilePath As String = ApplicationStartupPath & "/Img/edit_icon.png"
         ' Copy Image
-        Dim copyImageFilePath As String = ApplicationStartupPath & "\Img\copy_icon.png"
+        Dim copyImageFilePath As String = ApplicationStartupPath & "/Img/copy_icon.png"
 
         'Scale images
         deleteImage = DGVTemplates.ScaleImage(0.7F, New Bitmap(deleteImageFilePath))
@@ -43,7 +43,7 @@ Public Class DGVTemplates
         copyImage = DGVTemplates.ScaleImage(0.7F, New Bitmap(copyImageFilePath))
 
         'No Preview Image
-        Dim noPreviewImageFilePath As String = ApplicationStartupPath & "\Img\nopreview.gif"
+        Dim noPreviewImageFilePath As String = ApplicationStartupPath & "/Img/nopreview.gif"
         noPreviewImage = New Bitmap(noPreviewImageFilePath)
 
         ' Template Name

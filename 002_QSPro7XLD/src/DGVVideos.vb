@@ -40,7 +40,7 @@ Public Class DGVVideos
 
         ' The placeholder image is loaded once per grid. If the file is missing, the Bitmap
         ' constructor throws and the grid cannot be created.
-        Dim noPreviewImageName As String = Application.StartupPath & "\Img\nopreview.gif"
+        Dim noPreviewImageName As String = Application.StartupPath & "/Img/nopreview.gif"
         noPreviewImage = New System.Drawing.Bitmap(noPreviewImageName)
 
         AddHandler DGV.CellFormatting, AddressOf DGV_CellFormatting

@@ -32,9 +32,9 @@ Public Class DGVWebLoaderSchedules
 		Dim tblName As String = "tbl_web_loader_schedules"
 		Dim appPath = Application.StartupPath
 
-		Dim deleteImgPath = appPath + "\Img\delete_icon.png"
-		Dim editImgPath = appPath + "\Img\edit_icon.png"
-		Dim copyImgPath = appPath + "\Img\copy_icon.png"
+		Dim deleteImgPath = appPath + "/Img/delete_icon.png"
+		Dim editImgPath = appPath + "/Img/edit_icon.png"
+		Dim copyImgPath = appPath + "/Img/copy_icon.png"
 
 		' Icons load from the Img folder beside the executable, so construction fails if any file
 		' is missing.

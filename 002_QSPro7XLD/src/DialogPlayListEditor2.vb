@@ -119,10 +119,10 @@ Public Class DialogPlayListEditor2
         Me.bCopyItem = False
 
         ' The Bitmap constructor throws if the image file is missing under the startup folder.
-        Dim channelPrevFile As String = System.Windows.Forms.Application.StartupPath & "\Img\channelPreview.jpg"
+        Dim channelPrevFile As String = System.Windows.Forms.Application.StartupPath & "/Img/channelPreview.jpg"
         Me.mChannelPreview = New Bitmap(channelPrevFile)
 
-        Dim musicPrevFile As String = System.Windows.Forms.Application.StartupPath & "\Img\musicPreview1.png"
+        Dim musicPrevFile As String = System.Windows.Forms.Application.StartupPath & "/Img/musicPreview1.png"
         Me.mMusicPreview = New Bitmap(musicPrevFile)
 
     End Sub
@@ -1320,12 +1320,12 @@ Public Class DialogPlayListEditor2
         'build the playlist preview
 
         Dim c2prv As New Bitmap(System.Windows.Forms.Application.StartupPath & _
-                                                "\Img\channelPreview.jpg")
+                                                "/Img/channelPreview.jpg")
         Dim ndFile As String = System.Windows.Forms.Application.StartupPath & _
-                                                "\Img\nopreview.gif"
+                                                "/Img/nopreview.gif"
         Dim ndPrev As New Bitmap(ndFile)
         Dim mP As New Bitmap(System.Windows.Forms.Application.StartupPath & _
-                                                 "\Img\musicPreview1.png")
+                                                 "/Img/musicPreview1.png")
 
         Dim sarr As New List(Of Bitmap)
 
@@ -1398,12 +1398,12 @@ Public Class DialogPlayListEditor2
 
 
         Dim imgContinue As New Bitmap(System.Windows.Forms.Application.StartupPath & _
-                                      "\Img\plcontinue.jpg")
+                                      "/Img/plcontinue.jpg")
 
         ' An empty list returns the fixed no-playlist image instead of a zero-width panel.
         If bList.Count = 0 Then
             Return New Bitmap(System.Windows.Forms.Application.StartupPath & _
-                                      "\Img\noPLpreview.jpg")
+                                      "/Img/noPLpreview.jpg")
 
         End If
 

@@ -218,7 +218,7 @@ Public Class Main
         PDataObj = PlayerDataObj.Instance()
         PDataObj.SetData(mDataManager)
 
-        Dim noPreviewFN As String = Application.StartupPath & "\Img\nopreview.gif"
+        Dim noPreviewFN As String = Application.StartupPath & "/Img/nopreview.gif"
         Dim MPlayerFN As String = MPlayerPath()
 
         PreviewManager.Instance().Initialize(GetPreviewDir, noPreviewFN, MPlayerFN)

@@ -485,6 +485,7 @@ Partial Class UCPlayerTable
         '
         'PlayerDataGridView1
         '
+        Me.PlayerDataGridView1.AllowUserToAddRows = False
         Me.PlayerDataGridView1.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.PlayerDataGridView1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PlayerDataGridView1.Location = New System.Drawing.Point(0, 0)

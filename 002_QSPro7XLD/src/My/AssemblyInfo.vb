@@ -14,5 +14,8 @@
 'The following GUID is for the ID of the typelib if this project is exposed to COM
 <Assembly: System.Runtime.InteropServices.Guid("6f0b8a52-3c1e-4d7a-9a64-2f1c0e5b7d41")>
 
+' The tests drive the program through its default form instances and settings.
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("Tests")>
+
 <Assembly: System.Reflection.AssemblyVersion("7.0.0.0")>
 <Assembly: System.Reflection.AssemblyFileVersion("7.0.0.0")>
