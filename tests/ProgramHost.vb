@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Net
 Imports System.Threading
 Imports System.Windows.Forms
+Imports NUnit.Framework
 Imports QSPro7X_LD
 
 ''' <summary>
@@ -119,6 +120,41 @@ Public NotInheritable Class ProgramHost
         If Not media.ApplyChangesToDB(err) Then Throw New Exception(err)
     End Sub
 
+    Private Shared ReadOnly players As New List(Of Process)
+
+    ''' <summary>
+    ''' Starts a player stand-in on a loopback address (the tests run in a network namespace of their
+    ''' own) with a fresh storage folder, and returns that folder; it stops when the test run ends.
+    ''' </summary>
+    Public Shared Function StartPlayer(address As String, Optional model As String = "") As String
+        Dim exe As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "..", "..", "stubs", "PlayerStandIn", "bin", "Debug", "PlayerStandIn.exe"))
+        Dim storage As String = Path.Combine(Path.GetTempPath(), "qsplayer-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(storage)
+        Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}"" {3}", exe, address, storage, model))
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        Dim p As Process = Process.Start(psi)
+        SyncLock players
+            players.Add(p)
+        End SyncLock
+        ' It prints one line once it answers.
+        Dim ready = p.StandardOutput.ReadLineAsync()
+        If Not ready.Wait(30000) OrElse ready.Result Is Nothing Then Throw New TimeoutException("player stand-in did not start on " & address)
+        Return storage
+    End Function
+
+    Public Shared Sub StopPlayers()
+        SyncLock players
+            For Each p In players
+                Try
+                    p.Kill()
+                Catch ex As Exception
+                End Try
+            Next
+            players.Clear()
+        End SyncLock
+    End Sub
+
     Private Shared Sub CopyFolder(src As String, dest As String)
         If Not Directory.Exists(src) Then Return
         For Each f In Directory.GetFiles(src, "*", SearchOption.AllDirectories)
@@ -209,5 +245,14 @@ Public NotInheritable Class ProgramHost
     ''' <summary>Closes a dialog with the given result, on its own thread.</summary>
     Public Shared Sub CloseDialog(f As Form, result As DialogResult)
         f.Invoke(Sub() f.DialogResult = result)
+    End Sub
+End Class
+
+''' <summary>Stops the player stand-ins that tests started, once every test has run.</summary>
+<SetUpFixture>
+Public Class ProgramHostTeardown
+    <OneTimeTearDown>
+    Public Sub StopPlayers()
+        ProgramHost.StopPlayers()
     End Sub
 End Class
