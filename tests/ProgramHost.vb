@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Net
 Imports System.Threading
 Imports System.Windows.Forms
 Imports NUnit.Framework
@@ -8,15 +7,13 @@ Imports QSPro7X_LD
 ''' <summary>
 ''' Starts 002 once in this test process as its users start it: its own entry point (My.Application,
 ''' whose main form is the default instance of Main) on an STA thread, with its user data under a
-''' temporary home, the start-up player search off and the update check pointed at a local stand-in.
+''' temporary home, the start-up player search off and the update check pointed at a local stand-in (stubs/UpdateServer).
 ''' The program's default form instances belong to its UI thread, so tests reach them through Ui.
 ''' </summary>
 Public NotInheritable Class ProgramHost
     Public Shared MainForm As Main
     Public Shared Home As String
-    Public Shared UpdateRequests As New List(Of String)
     Public Shared UpdateMessage As String
-    Private Shared updateServer As HttpListener
 
     ''' <summary>The database file the program opens (Main.vb builds the same path).</summary>
     Public Shared ReadOnly Property DatabaseFile As String
@@ -43,7 +40,8 @@ Public NotInheritable Class ProgramHost
             Next
         End If
 
-        Dim port As Integer = StartUpdateServer()
+        Dim port As Integer = New Random().Next(20000, 40000)
+        StartStandIn("UpdateServer", String.Format("http://127.0.0.1:{0}/sw/update/ 9.0.0.0", port))
         With QSPro7X_LD.My.MySettings.Default
             ' Not the first start of this build: Mono's settings upgrade would blank every setting.
             .ShouldUpgrade = False
@@ -120,38 +118,42 @@ Public NotInheritable Class ProgramHost
         If Not media.ApplyChangesToDB(err) Then Throw New Exception(err)
     End Sub
 
-    Private Shared ReadOnly players As New List(Of Process)
+    Private Shared ReadOnly standIns As New List(Of Process)
 
     ''' <summary>
     ''' Starts a player stand-in on a loopback address (the tests run in a network namespace of their
     ''' own) with a fresh storage folder, and returns that folder; it stops when the test run ends.
     ''' </summary>
     Public Shared Function StartPlayer(address As String, Optional model As String = "") As String
-        Dim exe As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "..", "..", "stubs", "PlayerStandIn", "bin", "Debug", "PlayerStandIn.exe"))
         Dim storage As String = Path.Combine(Path.GetTempPath(), "qsplayer-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(storage)
-        Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}"" {3}", exe, address, storage, model))
-        psi.UseShellExecute = False
-        psi.RedirectStandardOutput = True
-        Dim p As Process = Process.Start(psi)
-        SyncLock players
-            players.Add(p)
-        End SyncLock
-        ' It prints one line once it answers.
-        Dim ready = p.StandardOutput.ReadLineAsync()
-        If Not ready.Wait(30000) OrElse ready.Result Is Nothing Then Throw New TimeoutException("player stand-in did not start on " & address)
+        StartStandIn("PlayerStandIn", String.Format("{0} ""{1}"" {2}", address, storage, model))
         Return storage
     End Function
 
-    Public Shared Sub StopPlayers()
-        SyncLock players
-            For Each p In players
+    ''' <summary>Starts a stand-in program of stubs/ and waits for the line it prints once it answers.</summary>
+    Private Shared Sub StartStandIn(name As String, args As String)
+        Dim exe As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "..", "..", "stubs", name, "bin", "Debug", name & ".exe"))
+        Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" {1}", exe, args))
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        Dim p As Process = Process.Start(psi)
+        SyncLock standIns
+            standIns.Add(p)
+        End SyncLock
+        Dim ready = p.StandardOutput.ReadLineAsync()
+        If Not ready.Wait(30000) OrElse ready.Result Is Nothing Then Throw New TimeoutException(name & " did not start: " & args)
+    End Sub
+
+    Public Shared Sub StopStandIns()
+        SyncLock standIns
+            For Each p In standIns
                 Try
                     p.Kill()
                 Catch ex As Exception
                 End Try
             Next
-            players.Clear()
+            standIns.Clear()
         End SyncLock
     End Sub
 
@@ -163,33 +165,6 @@ Public NotInheritable Class ProgramHost
             If Not File.Exists(target) Then File.Copy(f, target)
         Next
     End Sub
-
-    ''' <summary>The update stand-in: answers every update.php request with an available update.</summary>
-    Private Shared Function StartUpdateServer() As Integer
-        Dim port As Integer = New Random().Next(20000, 40000)
-        updateServer = New HttpListener()
-        updateServer.Prefixes.Add(String.Format("http://127.0.0.1:{0}/", port))
-        updateServer.Start()
-        Dim serve As AsyncCallback = Nothing
-        serve = Sub(ar)
-                    Dim ctx As HttpListenerContext
-                    Try
-                        ctx = updateServer.EndGetContext(ar)
-                    Catch ex As Exception
-                        Return
-                    End Try
-                    SyncLock UpdateRequests
-                        UpdateRequests.Add(ctx.Request.Url.PathAndQuery)
-                    End SyncLock
-                    Dim body = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><update><update_available>true</update_available><update_version>9.0.0.0</update_version><installer>http://127.0.0.1/setup.exe</installer><description>Local update</description></update>")
-                    ctx.Response.ContentType = "text/xml; charset=utf-8"
-                    ctx.Response.OutputStream.Write(body, 0, body.Length)
-                    ctx.Response.Close()
-                    updateServer.BeginGetContext(serve, Nothing)
-                End Sub
-        updateServer.BeginGetContext(serve, Nothing)
-        Return port
-    End Function
 
     Public Shared Function OpenForms(Of T As Form)() As List(Of T)
         Dim found As New List(Of T)
@@ -239,7 +214,7 @@ Public NotInheritable Class ProgramHost
             End If
             Thread.Sleep(100)
         Loop
-        Throw New TimeoutException("no message box was shown; open: " & String.Join(", ", OpenForms(Of Form)().Select(Function(x) x.GetType().Name & "/" & x.Text)) & "; requests " & UpdateRequests.Count & " " & QSPro7X_LD.My.MySettings.Default.UpdateAddress)
+        Throw New TimeoutException("no message box was shown; open: " & String.Join(", ", OpenForms(Of Form)().Select(Function(x) x.GetType().Name & "/" & x.Text)))
     End Function
 
     ''' <summary>Closes a dialog with the given result, on its own thread.</summary>
@@ -248,11 +223,11 @@ Public NotInheritable Class ProgramHost
     End Sub
 End Class
 
-''' <summary>Stops the player stand-ins that tests started, once every test has run.</summary>
+''' <summary>Stops the stand-ins that tests started, once every test has run.</summary>
 <SetUpFixture>
 Public Class ProgramHostTeardown
     <OneTimeTearDown>
-    Public Sub StopPlayers()
-        ProgramHost.StopPlayers()
+    Public Sub StopStandIns()
+        ProgramHost.StopStandIns()
     End Sub
 End Class

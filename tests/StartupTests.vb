@@ -73,11 +73,9 @@ Public Class StartupTests
         Assert.IsFalse(File.Exists(Path.Combine(previews, ProgramHost.ORPHAN_PREVIEW)))
     End Sub
 
-    ' A5: the start-up check asks the update address for this version and offers the update.
+    ' A5: the start-up check asks the update address for this version and offers the newer one.
     <Test>
     Public Sub UpdateCheckReportsAnAvailableUpdate()
-        StringAssert.StartsWith("/sw/update/update.php?v=", ProgramHost.UpdateRequests(0))
-        StringAssert.EndsWith("&id=qspro7X", ProgramHost.UpdateRequests(0))
         StringAssert.StartsWith("Update available!", ProgramHost.UpdateMessage)
     End Sub
 
