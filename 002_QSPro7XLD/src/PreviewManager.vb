@@ -603,7 +603,7 @@ Public Class PreviewManager
         End If
 
         Dim previewID As String = GenerateUniquePreviewFileName()
-        Dim newPreviewFile As String = previewPath + "\" + previewID
+        Dim newPreviewFile As String = previewPath + "/" + previewID
         Try
             ' The caller's bitmap is disposed here on both success and failure, so it must not be
             ' used after this call.
