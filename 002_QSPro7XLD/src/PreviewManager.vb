@@ -465,7 +465,7 @@ Public Class PreviewManager
         End If
 
         Dim previewID As String = GenerateUniquePreviewFileName()
-        Dim newPreviewFile As String = previewPath + "\" + previewID
+        Dim newPreviewFile As String = previewPath + "/" + previewID
         Try
             newBitMap.Save(newPreviewFile, System.Drawing.Imaging.ImageFormat.Jpeg)
         Catch ex As Exception
