@@ -11,6 +11,11 @@ Public Class HelpManager
         Dim baseDirname As String = Path.Combine(Application.StartupPath, "HelpFiles", "site")
         Dim filepath As String = ""
 
+        ' A "#section" after the page goes into the URI's fragment: a file path made into a URI
+        ' keeps "#" as part of the file name.
+        Dim anchor As String = If(startFile.Contains("#"), startFile.Substring(startFile.IndexOf("#"c)), "")
+        startFile = startFile.Substring(0, startFile.Length - anchor.Length)
+
         If startFile = String.Empty Then
             filepath = Path.Combine(baseDirname, "index.html")
         Else
@@ -18,7 +23,7 @@ Public Class HelpManager
         End If
 
 
-        DialogWebHelp.RunDialog(filepath)
+        DialogWebHelp.RunDialog(New Uri(filepath).AbsoluteUri & anchor)
 
     End Sub
 
