@@ -864,8 +864,8 @@ Public Class Main
 
     Private Sub DeleteAllPlayersCommon()
         If (Windows.Forms.DialogResult.Yes = JWMsgBox.ShowQuestionBox(Me, "Are you sure you want to delete all players? All players will also be remove from groups.", "Yes", "No")) Then
+            DoRemovePlayerFromGroup(PlayerDataObj.Instance().GetPlayerObjList(), "", True)
             PlayerDataObj.Instance().DeleteAllPlayers()
-            mDataManager.DataTableGroups.Table.Clear()
             PopulateTreeView()
             ReloadIdleStatusMonitor()
         End If
