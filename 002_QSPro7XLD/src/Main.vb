@@ -996,7 +996,7 @@ Public Class Main
 #End Region
 
     Private Function GetPreviewDir() As String
-        Return (IO.Path.GetDirectoryName(Application.UserAppDataPath) & "\previews")
+        Return (IO.Path.GetDirectoryName(Application.UserAppDataPath) & "/previews")
     End Function
 
     Public Sub PlaylistDeleteRows(ByVal dgv As DGVPlaylists, ByVal lst As List(Of DataGridViewRow))

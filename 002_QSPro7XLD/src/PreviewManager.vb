@@ -557,7 +557,7 @@ Public Class PreviewManager
         End If
 
         Dim previewID As String = GenerateUniquePreviewFileName()
-        Dim newPreviewFile As String = previewPath + "\" + previewID
+        Dim newPreviewFile As String = previewPath + "/" + previewID
         ' The caller's bitmap is saved and then disposed on both success and failure, so it must
         ' not be used after this call.
         Dim newBitMap As Bitmap = bmp
