@@ -135,7 +135,7 @@ Public Class DialogTunerSettings
                 Case TNETLoader.TLEventType.ETError
                     AddMessage(eo.Message)
                 Case TNETLoader.TLEventType.ET_get_tuner
-                    Dim ed As TNETLoader.ed_get_tuner = eo.EventTypeData()
+                    Dim ed As TNETLoader.ed_get_tuner = eo.EventTypeData
                     ' The selected item is the player that was queried, because cbPlayer stays
                     ' disabled until ETOperationComplete.
                     Dim pi As PlayerItem = cbPlayer.SelectedItem()
@@ -144,7 +144,7 @@ Public Class DialogTunerSettings
                     End If
                     UpdateSettings(ed)
                 Case TNETLoader.TLEventType.ET_get_channel_scan_table
-                    Dim ed As TNETLoader.ed_get_channel_scan_table = eo.EventTypeData()
+                    Dim ed As TNETLoader.ed_get_channel_scan_table = eo.EventTypeData
                     ' The sort uses the column name channel_number, but the message reads columns
                     ' by position 1 to 3. The table's column order must stay as the format text
                     ' assumes.
@@ -160,7 +160,7 @@ Public Class DialogTunerSettings
                     ' Controls disabled by a click are re-enabled only here, when the loader
                     ' reports that the operation completed.
                     EnableItems(EnableState.es_start)
-                    Dim cs As TNETLoader.CompleteStatus = eo.EventTypeData()
+                    Dim cs As TNETLoader.CompleteStatus = eo.EventTypeData
                     ' A nonzero errorCount means failure. A command name not listed here logs
                     ' nothing.
                     If cs.errorCount Then
