@@ -773,7 +773,7 @@ Public Class DialogPublish
             StartupItem = String.Format("StartupItem,Html,{0}.html{1}", WebsiteUtil.WebSafeName(lcanvas.CanvasName), vbCrLf)
         Else
             If plo.PlayList.Count Then
-                StartupItem = String.Format("StartupItem,Playlist,{0}", playlistFileName, vbCrLf)
+                StartupItem = String.Format("StartupItem,Playlist,{0}{1}", playlistFileName, vbCrLf)
             End If
         End If
 
