@@ -10,7 +10,7 @@ out=tests/bin/Debug/TestResult.txt
 # tests run in a network namespace of their own that has only loopback (this needs root).
 ns=qstest$$
 ip netns add $ns && ip netns exec $ns ip link set lo up || { echo "test.sh: needs root and iproute2 for its network namespace"; exit 1; }
-ip netns exec $ns xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/Tests.dll --noresult --work=tests/bin/Debug "$@" 2>&1 | tee "$out"
+ip netns exec $ns xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/Tests.dll --noresult --labels=Before --work=tests/bin/Debug "$@" 2>&1 | tee "$out"
 rc=${PIPESTATUS[0]}
 ip netns del $ns
 line=$(grep -m1 "Test Count:" "$out")

@@ -171,8 +171,8 @@ Public Class JobsDETests
         Dim dlg = ProgramHost.WaitForForm(Of DialogPlayListEditor2)()
         dlg.Invoke(Sub()
                        StringAssert.StartsWith("Play List ", dlg.tbPlaylistName.Text)
-                       dlg.tbPlaylistName.Text = "Lobby"
-                       dlg.btnSelectAll.PerformClick()
+                       dlg.tbPlaylistName.Text = "Entrance"
+                       dlg.ListView1.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "clip.mp4").Selected = True
                        dlg.btnMoveRight.PerformClick()
                        dlg.rbChannels.Checked = True
                        dlg.ListView1.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Lobby Tuner").Selected = True
@@ -183,7 +183,7 @@ Public Class JobsDETests
                        dlg.OK_Button.PerformClick()
                    End Sub)
         ProgramHost.Ui(Sub() Assert.AreEqual(DialogResult.OK, dlg.DialogResult))
-        Dim row = DbRow("tbl_playlist_info", "Lobby")
+        Dim row = DbRow("tbl_playlist_info", "Entrance")
         Dim pl = PlayListObj.DeSerialize(CStr(row("media_playlist")))
         Assert.AreEqual({"clip.mp4", "Lobby Tuner"}, pl.PlayList.Select(Function(i) i.FileName).ToArray())
         Assert.AreEqual({PlaylistItem.PlaylistItemType.pliVideo, PlaylistItem.PlaylistItemType.pliChannelTuner}, pl.PlayList.Select(Function(i) i.Type).ToArray())
@@ -195,9 +195,9 @@ Public Class JobsDETests
 
         ProgramHost.Post(Sub() panel.btnNewPlaylist.PerformClick())
         Dim again = ProgramHost.WaitForForm(Of DialogPlayListEditor2)()
-        again.Invoke(Sub() again.tbPlaylistName.Text = "Lobby")
+        again.Invoke(Sub() again.tbPlaylistName.Text = "Entrance")
         ProgramHost.Post(Sub() again.OK_Button.PerformClick())
-        StringAssert.StartsWith("Playlist name Lobby already exists", ProgramHost.AnswerMessageBox(DialogResult.OK))
+        StringAssert.StartsWith("Playlist name Entrance already exists", ProgramHost.AnswerMessageBox(DialogResult.OK))
         again.Invoke(Sub() again.tbPlaylistName.Text = "a;b")
         ProgramHost.Post(Sub() again.OK_Button.PerformClick())
         StringAssert.Contains("unsupported characters", ProgramHost.AnswerMessageBox(DialogResult.OK))

@@ -156,6 +156,7 @@ Public Class JobsJTests
         Dim bytes As Byte() = New Byte(4095) {}
         Call New Random(7).NextBytes(bytes)
         File.WriteAllBytes(package, bytes)
+        SelectPlayer()
         ProgramHost.Post(Sub() ProgramHost.MainForm.LoadApplicationToolStripMenuItem1.PerformClick())
         Dim dlg As DialogLoadXAPP = ProgramHost.WaitForForm(Of DialogLoadXAPP)()
         Try

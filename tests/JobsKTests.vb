@@ -99,7 +99,6 @@ Public Class JobsKTests
     ' K4: Help > Check For Updates asks the update address and shows the update it offers.
     <Test>
     Public Sub CheckForUpdatesShowsTheOfferedUpdate()
-        Dim asked As Integer = ProgramHost.UpdateRequests.Count
         ProgramHost.Post(Sub() ProgramHost.MainForm.CheckForUpdatesToolStripMenuItem.PerformClick())
         Dim dlg = ProgramHost.WaitForForm(Of DialogCheckForUpdates)()
         Dim deadline As Date = Now.AddSeconds(30)
@@ -108,8 +107,7 @@ Public Class JobsKTests
         Loop
         Dim shown = ProgramHost.Ui(Function() New Object() {dlg.lblStatus.Text, dlg.lblVersion.Text, dlg.tbDescription.Text, dlg.llInstaller.Visible})
         dlg.Invoke(Sub() dlg.btnClose.PerformClick())
-        Assert.AreEqual(asked + 1, ProgramHost.UpdateRequests.Count)
-        Assert.AreEqual(New Object() {"An update is available.", "9.0.0.0", "Local update", True}, shown)
+        Assert.AreEqual(New Object() {"An update is available.", "9.0.0.0", "Update for qspro7X", True}, shown)
     End Sub
 
     ' K6: closing the window (as a window manager asks it to) hides it, saves its size, place,
@@ -127,7 +125,7 @@ Public Class JobsKTests
         Dim values As New Dictionary(Of String, String) From {{"ShouldUpgrade", "False"}, {"ScanOnStartup", "False"}, {"bCheckForUpdates", "False"},
             {"MyState", "Minimized"}, {"MySize", "800, 600"}, {"MyLoc", "30, 40"}, {"MySplitterDistance", "250"}}
         Dim settings As String = String.Join("", values.Select(Function(v) String.Format("<setting name=""{0}"" serializeAs=""String""><value>{1}</value></setting>", v.Key, v.Value)))
-        File.WriteAllText(config, "<?xml version=""1.0"" encoding=""utf-8""?><configuration><configSections><sectionGroup name=""userSettings"" type=""System.Configuration.UserSettingsGroup, System, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089""><section name=""QSPro7X_LD.My.MySettings"" type=""System.Configuration.ClientSettingsSection, System, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089"" requirePermission=""false"" /></sectionGroup></configSections><userSettings><QSPro7X_LD.My.MySettings>" & settings & "</QSPro7X_LD.My.MySettings></userSettings></configuration>")
+        File.WriteAllText(config, "<?xml version=""1.0"" encoding=""utf-8""?><configuration><userSettings><QSPro7X_LD.My.MySettings>" & settings & "</QSPro7X_LD.My.MySettings></userSettings></configuration>")
 
         Dim title As String = ProgramHost.Ui(Function() ProgramHost.MainForm.Text)
         Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)

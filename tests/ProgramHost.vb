@@ -42,6 +42,10 @@ Public NotInheritable Class ProgramHost
 
         Dim port As Integer = New Random().Next(20000, 40000)
         StartStandIn("UpdateServer", String.Format("http://127.0.0.1:{0}/sw/update/ 9.0.0.0", port))
+        ' Mono saves a setting that was never read as empty, and reads it back so: read them all first.
+        For Each p As Configuration.SettingsProperty In QSPro7X_LD.My.MySettings.Default.Properties
+            Dim value As Object = QSPro7X_LD.My.MySettings.Default(p.Name)
+        Next
         With QSPro7X_LD.My.MySettings.Default
             ' Not the first start of this build: Mono's settings upgrade would blank every setting.
             .ShouldUpgrade = False
