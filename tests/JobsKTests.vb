@@ -125,7 +125,7 @@ Public Class JobsKTests
         Dim values As New Dictionary(Of String, String) From {{"ShouldUpgrade", "False"}, {"ScanOnStartup", "False"}, {"bCheckForUpdates", "False"},
             {"MyState", "Minimized"}, {"MySize", "800, 600"}, {"MyLoc", "30, 40"}, {"MySplitterDistance", "250"}}
         Dim settings As String = String.Join("", values.Select(Function(v) String.Format("<setting name=""{0}"" serializeAs=""String""><value>{1}</value></setting>", v.Key, v.Value)))
-        File.WriteAllText(config, "<?xml version=""1.0"" encoding=""utf-8""?><configuration><userSettings><QSPro7X_LD.My.MySettings>" & settings & "</QSPro7X_LD.My.MySettings></userSettings></configuration>")
+        File.WriteAllText(config, "<?xml version=""1.0"" encoding=""utf-8""?><configuration><configSections><sectionGroup name=""userSettings"" type=""System.Configuration.UserSettingsGroup, System, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089""><section name=""QSPro7X_LD.My.MySettings"" type=""System.Configuration.ClientSettingsSection, System, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089"" requirePermission=""false"" /></sectionGroup></configSections><userSettings><QSPro7X_LD.My.MySettings>" & settings & "</QSPro7X_LD.My.MySettings></userSettings></configuration>")
 
         Dim title As String = ProgramHost.Ui(Function() ProgramHost.MainForm.Text)
         Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)

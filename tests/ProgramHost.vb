@@ -200,7 +200,7 @@ Public NotInheritable Class ProgramHost
             If f IsNot Nothing Then Return f
             Thread.Sleep(100)
         Loop
-        Throw New TimeoutException("no " & GetType(T).Name & " was shown")
+        Throw New TimeoutException("no " & GetType(T).Name & " was shown; open: " & String.Join(", ", OpenForms(Of Form)().Where(Function(x) x.Visible).Select(Function(x) x.GetType().Name & " " & x.Text)))
     End Function
 
     ''' <summary>
