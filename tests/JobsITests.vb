@@ -178,6 +178,7 @@ Public Class JobsITests
         dlg.Invoke(Sub() dlg.tbTunerChannel.Text = "14-1")
         Click(dlg, dlg.btnPlayTuner)
         WaitUntil(dlg, Function() dlg.tbMessages.Text.Contains("Play tuner command sent"), Function() dlg.tbMessages.Text)
+        StringAssert.DoesNotContain("Play tuner failed", dlg.Invoke(Function() dlg.tbMessages.Text))
         Click(dlg, dlg.btnExit)
     End Sub
 

@@ -143,7 +143,7 @@ Partial Public Class TNETLoader
 
             'Set tuner channel
             result = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".tuner.playTuner.0"), _
-                                            player.IPAddress, 161, "public", args.channel, ISNMPCommander.Type.INTEGER)
+                                            player.IPAddress, 161, "public", args.channel, ISNMPCommander.Type.STRING)
 
             If result.snmpError = False Then
                 'Ok
