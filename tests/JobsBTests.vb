@@ -58,6 +58,7 @@ Public Class JobsBTests
             Dim row As DataRow = Stored(New DTPlayerInfo(Db())).Rows.Find(mac)
             Assert.AreEqual({"198.18.0.2", "<no label>"}, {row(1), row(3)})
             Assert.AreEqual("198.18.0.2", Listed().Single(Function(o) o.ID = mac).IP)
+            SelectRows(UCPlayerTable.ALL_PLAYERS_GROUP_NAME, mac)
 
             Ip(String.Format("-n {0} addr del 198.18.0.2/24 dev {1}", peer, there))
             Ip(String.Format("-n {0} addr add 198.18.0.3/24 dev {1}", peer, there))
@@ -206,9 +207,42 @@ Public Class JobsBTests
         Assert.IsNull(Stored(New TorriLix.DTGroupInfo(Db())).Rows.Find("B10 group"))
         Assert.IsNull(Stored(New TorriLix.DTGroups(Db())).Rows.Find(New String() {"B10 group", mac}))
         Assert.IsNotNull(Stored(New DTPlayerInfo(Db())).Rows.Find(mac))
+        ' The deleted header was the list's last row and the current one: the list still works.
+        SelectRows(UCPlayerTable.ALL_PLAYERS_GROUP_NAME, mac)
+        Assert.AreEqual(mac, ProgramHost.Ui(Function() Table().GetSelectedPlayers().Single().MACAddress))
+    End Sub
+
+    ' B11: View > Player Label, MAC, and IP shows the label, ID and IP columns.
+    <Test>
+    Public Sub B11_LabelMacAndIpShowsAllThreeColumns()
+        Click(ProgramHost.MainForm.PlayerNameIPandMACMenuItem)
+        WaitUntil(Function() ProgramHost.Ui(Function() Table().PlayerDataGridView1.Columns(6).Visible))
+        Assert.AreEqual({True, True}, ProgramHost.Ui(Function() {Table().PlayerDataGridView1.Columns(4).Visible, Table().PlayerDataGridView1.Columns(5).Visible}))
+    End Sub
+
+    ' B12: the filter box keeps only the matching players, also when a player row is the current
+    ' one; its X shows every player again.
+    <Test>
+    Public Sub B12_FilterShowsOnlyMatchingPlayers()
+        Dim mac As String = NewPlayer("0200:7f00:020c", "127.0.2.12")
+        Dim other As String = NewPlayer("0200:7f00:021c", "127.0.2.28")
+        Click(ProgramHost.MainForm.ViewPlayerNameAndIPToolStripMenuItem)
+        SelectRows(UCPlayerTable.ALL_PLAYERS_GROUP_NAME, other)
+        Dim panel As UCPlayerMain = CType(GetType(Main).GetField("m_UCPlayerMain", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(ProgramHost.MainForm), UCPlayerMain)
+        ProgramHost.Ui(Sub() panel.tbPlayerFilter.Text = "127.0.2.12")
+        WaitUntil(Function() Not Shown().Contains(other))
+        Assert.AreEqual({mac}, Shown())
+        ProgramHost.Ui(Sub() panel.btnClearSearch.PerformClick())
+        WaitUntil(Function() Shown().Contains(other))
+        Assert.IsTrue(Shown().Contains(mac))
     End Sub
 
     ' ---- helpers ----
+
+    ''' <summary>The IDs of the player rows the list shows.</summary>
+    Private Shared Function Shown() As List(Of String)
+        Return ProgramHost.Ui(Function() Table().PlayerDataGridView1.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible AndAlso Not CType(r.DataBoundItem, PlayerDGVObj).IsGroup).Select(Function(r) CType(r.DataBoundItem, PlayerDGVObj).ID).ToList())
+    End Function
 
     Private Shared Function Db() As TorriLix.IDBI
         Return New TorriLix.DBILocal("Data Source=" & ProgramHost.DatabaseFile)
@@ -230,15 +264,20 @@ Public Class JobsBTests
         Return ProgramHost.Ui(Function() Table().PlayerDataGridView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.DataBoundItem, PlayerDGVObj)).ToList())
     End Function
 
-    ''' <summary>Selects the given players' rows under a group, or the group's header when none are given.</summary>
+    ''' <summary>
+    ''' Selects the given players' rows under a group, or the group's header when none are given;
+    ''' the first of them becomes the current row, as a click makes it.
+    ''' </summary>
     Private Shared Sub SelectRows(group As String, ParamArray ids As String())
         ProgramHost.Ui(Sub()
                            Dim grid As DataGridView = Table().PlayerDataGridView1
+                           Dim rows = grid.Rows.Cast(Of DataGridViewRow).Where(Function(r)
+                                                                                   Dim o As PlayerDGVObj = CType(r.DataBoundItem, PlayerDGVObj)
+                                                                                   Return o.GroupName = group AndAlso If(ids.Length = 0, o.IsGroup, Not o.IsGroup AndAlso ids.Contains(o.ID))
+                                                                               End Function).ToList()
+                           grid.CurrentCell = rows(0).Cells(grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.Visible).Index)
                            grid.ClearSelection()
-                           For Each r As DataGridViewRow In grid.Rows
-                               Dim o As PlayerDGVObj = CType(r.DataBoundItem, PlayerDGVObj)
-                               If o.GroupName = group AndAlso If(ids.Length = 0, o.IsGroup, Not o.IsGroup AndAlso ids.Contains(o.ID)) Then r.Selected = True
-                           Next
+                           rows.ForEach(Sub(r) r.Selected = True)
                        End Sub)
     End Sub
 

@@ -1490,8 +1490,7 @@ Public Class Main
         ViewIPAddressOnlyToolStripMenuItem.Checked = False
         PlayerNameIPandMACMenuItem.Checked = False
 
-        ' Both MAC formats tick the same menu item, and clicking that item always stores
-        ' LABEL_AND_MAC.
+        ' Both MAC formats tick the same menu item, and clicking that item stores LABEL_IP_MAC.
         Select Case (My.Settings.PlayerNameFormat)
             Case PlayerObj.PlayerNameFormat.LABEL_AND_IP
                 ViewPlayerNameAndIPToolStripMenuItem.Checked = True
@@ -1507,7 +1506,7 @@ Public Class Main
     End Sub
 
     Private Sub PlayerNameIPandMACMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PlayerNameIPandMACMenuItem.Click
-        My.Settings.PlayerNameFormat = CInt(PlayerObj.PlayerNameFormat.LABEL_AND_MAC)
+        My.Settings.PlayerNameFormat = CInt(PlayerObj.PlayerNameFormat.LABEL_IP_MAC)
         My.Settings.Save()
         UpdateTreeViewMode()
     End Sub

@@ -809,11 +809,14 @@ Public Class UCPlayerTable
 
     ''' <summary>
     ''' DataSource is set to Nothing first because assigning the same list reference again is
-    ''' ignored by the grid, so the new order and contents would not show. Every call also raises
-    ''' DataBindingComplete, which reapplies row visibility.
+    ''' ignored by the grid, so the new order and contents would not show. The list's currency
+    ''' manager is refreshed in between, so that a current position past a shrunken list is
+    ''' dropped before the grid reads it. Every call also raises DataBindingComplete, which
+    ''' reapplies row visibility.
     ''' </summary>
     Private Sub Rebind()
         PlayerDataGridView1.DataSource = Nothing
+        CType(PlayerDataGridView1.BindingContext(myList), CurrencyManager).Refresh()
         PlayerDataGridView1.DataSource = myList
     End Sub
 
@@ -901,16 +904,24 @@ Public Class UCPlayerTable
 
     ''' <summary>
     ''' Each rebind recreates every row as visible, so collapse and filter visibility is reapplied
-    ''' here after every bind. The CurrencyManager is suspended because a bound DataGridView throws
-    ''' InvalidOperationException when the row at the current position is made invisible. Group
-    ''' header rows are never hidden. In filter mode only SearchMatch counts and collapse state is
-    ''' ignored; otherwise only Collapser counts.
+    ''' here after every bind. A bound DataGridView throws InvalidOperationException when the row at
+    ''' the current position is made invisible, so the CurrencyManager is suspended, and as Mono's
+    ''' grid ignores that, a current player row that is to be hidden first hands the position to
+    ''' its group header. Group header rows are never hidden. In filter mode only SearchMatch counts
+    ''' and collapse state is ignored; otherwise only Collapser counts.
     ''' </summary>
     Private Sub PlayerDataGridView1_DataBindingComplete(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewBindingCompleteEventArgs) Handles PlayerDataGridView1.DataBindingComplete
 
         Dim dgv As DataGridView = sender
         Dim myBindingManager As CurrencyManager = dgv.BindingContext.Item(myList)
 
+        Dim pos As Integer = myBindingManager.Position
+        If pos >= 0 AndAlso Not IsGroupRow(pos) AndAlso dgv.Rows(pos).Cells(If(bFilterActive, ColumnIndex.SEARCH_MATCH, ColumnIndex.COLLAPSER)).Value = False Then
+            Do
+                pos -= 1
+            Loop Until IsGroupRow(pos)
+            myBindingManager.Position = pos
+        End If
         myBindingManager.SuspendBinding()
 
         For Each r As DataGridViewRow In dgv.Rows
