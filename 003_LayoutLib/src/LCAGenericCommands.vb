@@ -16,4 +16,13 @@ Public Class LCAGenericCommands
     Public Overrides Function CreateOnClickCode() As String
         Return Commands
     End Function
+
+    ''' <summary>
+    ''' The media the commands play, listed by LayoutCanvas.GetActionMediaReferences.
+    ''' </summary>
+    Public MediaReferences As New List(Of ActionMediaReference)
+
+    Public Overrides Function GetMediaReferences() As List(Of ActionMediaReference)
+        Return MediaReferences
+    End Function
 End Class

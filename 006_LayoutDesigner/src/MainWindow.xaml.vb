@@ -175,6 +175,165 @@ Public Class MainWindow
         MyDesignerCanvas.CF.SnapToGrid = cbSnapToGrid.IsChecked.GetValueOrDefault()
     End Sub
 
+    ''' <summary>
+    ''' A double-click on a button zone edits its commands and down state.
+    ''' </summary>
+    Private Sub DesignerItem_MouseDoubleClick(sender As Object, e As MouseButtonEventArgs)
+        Dim button As LayoutLib.LZButton = TryCast(CType(sender, DesignerItem).GetZoneData(), LayoutLib.LZButton)
+        If Not IsNothing(button) Then
+            EditCommands(button.ActionList, button.EOFActionList, button.DownState)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The layout's start-up commands, run as the page loads, and its end-of-file commands.
+    ''' </summary>
+    Private Sub btnPageCommands_Click(sender As Object, e As RoutedEventArgs) Handles btnPageCommands.Click
+        EditCommands(Layout.ActionList, Layout.EOFActionList, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' ZPButton on a button's actions and down state, or on the page's actions when state is
+    ''' Nothing. What it does not know as a command is left out and dropped on OK.
+    ''' </summary>
+    Private Sub EditCommands(ByVal actions As List(Of LayoutLib.LayoutClickAction), ByVal eofActions As List(Of LayoutLib.LayoutClickAction), ByVal state As LayoutLib.LayoutButtonState)
+        Dim zData As New ZDButton
+        zData.CommandStencilList.AddRange(From a In actions Select c = ActionToCommand(a) Where Not IsNothing(c))
+        zData.EOFCommandStencilList.AddRange(From a In eofActions Select c = ActionToCommand(a) Where Not IsNothing(c))
+        If Not IsNothing(state) Then
+            zData.EnableDownStateForegroundColor = state.ApplyForegroundColor
+            zData.DownStateForegroundColor = ToColor(state.ForegroundColor)
+            zData.EnableDownStateBackgroundColor = state.ApplyBackgroundColor
+            zData.DownStateBackgroundColor = ToColor(state.BackgroundColor)
+            zData.EnableDownStateBorderColor = state.ApplyBorderColor
+            zData.DownStateBorderColor = ToColor(state.BorderColor)
+            zData.EnableDownStateOpacity = state.ApplyOpacity
+            zData.DownStateOpacity = state.Opacity
+            zData.EnableDownStateBackgroundImage = state.ApplyBackgroundImage
+            zData.EnableDownStateOverlay = state.ApplyBackgroundOverlay
+            zData.DownStateOverlayColor = ToColor(state.OverlayColor)
+            zData.DownStateOverlayOpacity = state.OverlayOpacity
+            zData.EnableDownStateShift = state.ApplyShift
+            zData.DownStateRightShift = state.RightShift
+            zData.DownStateDownShift = state.DownShift
+        End If
+        If Not ZPButton.ShowWindow(Me, zData, mQS, False, IsNothing(state)) Then
+            Return
+        End If
+
+        actions.Clear()
+        actions.AddRange(zData.CommandStencilList.Select(AddressOf CommandToAction))
+        eofActions.Clear()
+        eofActions.AddRange(zData.EOFCommandStencilList.Select(AddressOf CommandToAction))
+        If Not IsNothing(state) Then
+            state.ApplyForegroundColor = zData.EnableDownStateForegroundColor
+            state.ForegroundColor = ToLayoutColor(zData.DownStateForegroundColor)
+            state.ApplyBackgroundColor = zData.EnableDownStateBackgroundColor
+            state.BackgroundColor = ToLayoutColor(zData.DownStateBackgroundColor)
+            state.ApplyBorderColor = zData.EnableDownStateBorderColor
+            state.BorderColor = ToLayoutColor(zData.DownStateBorderColor)
+            state.ApplyOpacity = zData.EnableDownStateOpacity
+            state.Opacity = zData.DownStateOpacity
+            state.ApplyBackgroundImage = zData.EnableDownStateBackgroundImage
+            state.ApplyBackgroundOverlay = zData.EnableDownStateOverlay
+            state.OverlayColor = ToLayoutColor(zData.DownStateOverlayColor)
+            state.OverlayOpacity = zData.DownStateOverlayOpacity
+            state.ApplyShift = zData.EnableDownStateShift
+            state.RightShift = zData.DownStateRightShift
+            state.DownShift = zData.DownStateDownShift
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A player or network command is a call of the page's player plugin (embed MediaPlayerPlugin,
+    ''' see 003's mp700_plugin_js); a page without the plugin (a PC browser) skips it.
+    ''' </summary>
+    Private Const PLUGIN_CALL As String = "  try {{ document.getElementById('MediaPlayerPlugin').{0}; }} catch (e) {{ }}"
+
+    ''' <summary>
+    ''' ZPButton's commands: the row template, the plugin call ({0} the command's parameter; none
+    ''' for the navigation commands) and the kind of media the parameter names.
+    ''' </summary>
+    Private Shared ReadOnly CommandKinds As New Dictionary(Of String, String()) From {
+        {ZPButton.Commands.GO_TO, {ZPButton.Templates.GO_TO_ACTION, "", ""}},
+        {ZPButton.Commands.SHOW_ZONE_SET, {ZPButton.Templates.ZONE_SET_ACTION, "", ""}},
+        {ZPButton.Commands.HIDE_ZONE_SET, {ZPButton.Templates.ZONE_SET_ACTION, "", ""}},
+        {ZPButton.Commands.HIDE_ALL_ZONE_SETS, {ZPButton.Templates.SIMPLE_ACTION, "", ""}},
+        {ZPButton.Commands.PLAY_VIDEO, {ZPButton.Templates.PLAY_ITEM_ACTION, "PlayVideo('{0}')", LayoutLib.ActionMediaReference.MT_VIDEO}},
+        {ZPButton.Commands.PLAY_PLAYLIST, {ZPButton.Templates.PLAY_ITEM_ACTION, "PlayPlaylist('{0}')", LayoutLib.ActionMediaReference.MT_PLAYLIST}},
+        {ZPButton.Commands.PLAY_IMAGE, {ZPButton.Templates.PLAY_ITEM_ACTION, "PlayImage('{0}')", LayoutLib.ActionMediaReference.MT_IMAGE}},
+        {ZPButton.Commands.PLAY_AUDIO, {ZPButton.Templates.PLAY_ITEM_ACTION, "PlayAudio('{0}')", LayoutLib.ActionMediaReference.MT_MUSIC}},
+        {ZPButton.Commands.STOP_PLAYBACK, {ZPButton.Templates.SIMPLE_ACTION, "Stop()", ""}},
+        {ZPButton.Commands.PLAY_NEXT, {ZPButton.Templates.SIMPLE_ACTION, "PlayNext()", ""}},
+        {ZPButton.Commands.PLAY_PREVIOUS, {ZPButton.Templates.SIMPLE_ACTION, "PlayPrevious()", ""}},
+        {ZPButton.Commands.VOLUME_UP, {ZPButton.Templates.SIMPLE_ACTION, "VolumeUp()", ""}},
+        {ZPButton.Commands.VOLUME_DOWN, {ZPButton.Templates.SIMPLE_ACTION, "VolumeDown()", ""}},
+        {ZPButton.Commands.SET_VOLUME, {ZPButton.Templates.SET_VOLUME_ACTION, "SetVolume('{0}')", ""}},
+        {ZPButton.Commands.MUTE, {ZPButton.Templates.SIMPLE_ACTION, "Mute()", ""}},
+        {ZPButton.Commands.PAUSE, {ZPButton.Templates.SIMPLE_ACTION, "Pause()", ""}},
+        {ZPButton.Commands.SEND_TCP, {ZPButton.Templates.SIMPLE_NETWORK_ACTION, "SendTCP('{0}')", ""}}}
+
+    ''' <summary>
+    ''' The LayoutLib action of a command; a play command's action lists the media it plays.
+    ''' </summary>
+    Private Shared Function CommandToAction(ByVal cs As CommandStencil) As LayoutLib.LayoutClickAction
+        Select Case cs.Name
+            Case ZPButton.Commands.GO_TO
+                Return New LayoutLib.LCAGoTo With {.Url = cs.ParmText}
+            Case ZPButton.Commands.SHOW_ZONE_SET
+                Return New LayoutLib.LCAZoneSetChange With {.ShowZoneSets = New List(Of String) From {cs.ParmText}}
+            Case ZPButton.Commands.HIDE_ZONE_SET
+                Return New LayoutLib.LCAZoneSetChange With {.HideZoneSets = New List(Of String) From {cs.ParmText}}
+            Case ZPButton.Commands.HIDE_ALL_ZONE_SETS
+                Return New LayoutLib.LCAHideAllZoneSets
+        End Select
+        Dim kind As String() = CommandKinds(cs.Name)
+        Dim lca As New LayoutLib.LCAGenericCommands With {.Commands = String.Format(PLUGIN_CALL, String.Format(kind(1), cs.ParmText))}
+        If kind(2).Length <> 0 Then
+            lca.MediaReferences.Add(New LayoutLib.ActionMediaReference(cs.ParmText, kind(2), cs.ParmText))
+        End If
+        Return lca
+    End Function
+
+    ''' <summary>
+    ''' The command an action of CommandToAction stands for, or Nothing.
+    ''' </summary>
+    Private Shared Function ActionToCommand(ByVal lca As LayoutLib.LayoutClickAction) As CommandStencil
+        Dim name As String = Nothing
+        Dim parm As String = ""
+        If TypeOf lca Is LayoutLib.LCAGoTo Then
+            name = ZPButton.Commands.GO_TO
+            parm = CType(lca, LayoutLib.LCAGoTo).Url
+        ElseIf TypeOf lca Is LayoutLib.LCAZoneSetChange Then
+            Dim zsc As LayoutLib.LCAZoneSetChange = CType(lca, LayoutLib.LCAZoneSetChange)
+            name = If(zsc.ShowZoneSets.Count <> 0, ZPButton.Commands.SHOW_ZONE_SET, ZPButton.Commands.HIDE_ZONE_SET)
+            parm = zsc.ShowZoneSets.Concat(zsc.HideZoneSets).FirstOrDefault()
+        ElseIf TypeOf lca Is LayoutLib.LCAHideAllZoneSets Then
+            name = ZPButton.Commands.HIDE_ALL_ZONE_SETS
+        ElseIf TypeOf lca Is LayoutLib.LCAGenericCommands Then
+            For Each kind As KeyValuePair(Of String, String()) In CommandKinds.Where(Function(k) k.Value(1).Length <> 0)
+                Dim pattern As String = Text.RegularExpressions.Regex.Escape(String.Format(PLUGIN_CALL, kind.Value(1))).Replace("\{0}", "(.*)")
+                Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(CType(lca, LayoutLib.LCAGenericCommands).Commands, "^" & pattern & "$")
+                If m.Success Then
+                    name = kind.Key
+                    parm = m.Groups(1).Value
+                End If
+            Next
+        End If
+        If IsNothing(name) Then
+            Return Nothing
+        End If
+        Return New CommandStencil(name, name, Colors.White, Colors.Blue, CommandKinds(name)(0)) With {.ParmText = parm}
+    End Function
+
+    Private Shared Function ToColor(ByVal lc As LayoutLib.LayoutColor) As Color
+        Return Color.FromArgb(lc.LColor.A, lc.LColor.R, lc.LColor.G, lc.LColor.B)
+    End Function
+
+    Private Shared Function ToLayoutColor(ByVal c As Color) As LayoutLib.LayoutColor
+        Return New LayoutLib.LayoutColor(System.Drawing.Color.FromArgb(c.A, c.R, c.G, c.B))
+    End Function
+
     Private Sub btnSave_Click(sender As Object, e As RoutedEventArgs) Handles btnSave.Click
         Dim errmsg As String = ""
         If SaveLayout(errmsg) Then
