@@ -265,8 +265,8 @@ Public Class JobsHTests
 #End Region
 
     ' H1: Load/Play of the playlist "Lobby" in a layout chosen with Pick: the player receives the
-    ' videos, the playlist and the layout page (Fast Uploading) and shows the page; the program
-    ' records what it loaded.
+    ' videos, the playlist and the layout page (Fast Uploading, then over HTTP) and shows the page;
+    ' the program records what it loaded.
     <Test>
     Public Sub LoadPlaySendsPlaylistAndLayoutAndStartsIt()
         ClearPlayer(storage1)
@@ -284,11 +284,16 @@ Public Class JobsHTests
             FileAssert.AreEqual(Path.Combine(mediaDir, v), Path.Combine(storage1, "HDD", "video", v))
         Next
         Assert.IsTrue(File.Exists(Path.Combine(storage1, "HDD", "playlist", PLAYLIST)))
-        Assert.IsTrue(File.Exists(Path.Combine(storage1, "HDD", "browser", "Lobby_layout.html")))
+        StringAssert.Contains("/Playlist/Lobby'", File.ReadAllText(Path.Combine(storage1, "HDD", "browser", "Lobby_layout.html")))
         Assert.AreEqual(PLAYLIST, ProgramHost.Ui(Function() panel.lblLoadedPlaylist.Text))
         Assert.AreEqual(LAYOUT, ProgramHost.Ui(Function() panel.lblLoadedLayout.Text))
         ' the player status the idle loop reads back from the player
         Assert.IsTrue(WaitUntil(Function() panel.lblCurrentTemplate.Text = LAYOUT), "the player does not show the layout")
+        ' over HTTP (Fast Uploading off) the playlist is stored as "h4": the page's video zone plays that
+        ClearPlayer(storage1)
+        StringAssert.Contains("Load/Play successful", WithoutFastUploading(Function() RunStatus(Sub() panel.btnLoadPlayer.PerformClick())))
+        Assert.IsTrue(File.Exists(Path.Combine(storage1, "HDD", "playlist", "h4")))
+        StringAssert.Contains("/Playlist/h4'", File.ReadAllText(Path.Combine(storage1, "HDD", "browser", "Lobby_layout.html")))
     End Sub
 
     ' H1: Cancel while the player fetches the files stops the load.
@@ -372,7 +377,7 @@ Public Class JobsHTests
     End Sub
 
     ' H5: Load Schedule publishes the schedule, sends it with its media and has the player load
-    ' it.
+    ' it; the player status then shows it running.
     <Test>
     Public Sub LoadScheduleSendsTheScheduleAndStartsIt()
         ClearPlayer(storage1)
@@ -392,6 +397,9 @@ Public Class JobsHTests
         For Each v In Videos
             Assert.IsTrue(File.Exists(Path.Combine(storage1, "HDD", "video", v)), v)
         Next
+        Assert.IsTrue(WaitUntil(Function() panel.lblCurrentSchedule.Text = SCHEDULE AndAlso panel.lblCurrentSchedulePL.Text = PLAYLIST AndAlso
+                                    panel.lblCurrentScheduleLayout.Text = LAYOUT AndAlso panel.lblLoadedSchedule.Text = SCHEDULE),
+                      "the player status does not show the schedule: " & ProgramHost.Ui(Function() panel.lblCurrentSchedule.Text))
     End Sub
 
     ' H6: Stop Schedule deletes the player's start-up file and stops it.

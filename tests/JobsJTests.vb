@@ -64,6 +64,7 @@ Public Class JobsJTests
                         ctx.Response.StatusCode = 404
                     End If
                     Dim body = Text.Encoding.UTF8.GetBytes(xml)
+                    ctx.Response.ContentLength64 = body.Length
                     ctx.Response.OutputStream.Write(body, 0, body.Length)
                     ctx.Response.Close()
                     updateFiles.BeginGetContext(serve, Nothing)
@@ -106,12 +107,19 @@ Public Class JobsJTests
         Return ProgramHost.MainForm.MP400ACommander.SNMP.SNMPGet(QuaraRel.AppConfiguration.OIDPrefix & name, PLAYER_IP, 161, "public").resultMessage
     End Function
 
-    ' J1: the manager check finds 1.3.0 newer than the player's 120, and Start Update hands the
-    ' package address to the player and reboots it.
+    ' J1: the manager check finds 1.3.0 newer than the player's 120, also at the third check in a
+    ' row, and Start Update hands the package address to the player and reboots it.
     <Test>
     Public Sub UpdatePlayerManagerPushesTheNewManager()
         QSPro7X_LD.My.MySettings.Default.XappManagerUpdateFile = updateBase & "mp7XXupdate/ManagerUpdate.xml"
         SelectPlayer()
+        For i As Integer = 1 To 2
+            ProgramHost.Post(Sub() ProgramHost.MainForm.UpdatePlayerManagerToolStripMenuItem.PerformClick())
+            Dim check As DialogUpdateManager = ProgramHost.WaitForForm(Of DialogUpdateManager)()
+            Assert.IsTrue(WaitFor(Function() check.btnStartUpdate.Enabled, 30), ProgramHost.Ui(Function() check.tbMessage.Text))
+            ProgramHost.Ui(Sub() check.btnExit.PerformClick())
+            WaitFor(Function() Not check.Visible AndAlso Not check.Modal, 10)
+        Next
         ProgramHost.Post(Sub() ProgramHost.MainForm.UpdatePlayerManagerToolStripMenuItem.PerformClick())
         Dim dlg As DialogUpdateManager = ProgramHost.WaitForForm(Of DialogUpdateManager)()
         Try
@@ -148,8 +156,8 @@ Public Class JobsJTests
         End Try
     End Sub
 
-    ' J3: a .tgz package is served to the player, which fetches it; Get Version then names it, and
-    ' Erase Application removes it again.
+    ' J3: a .tgz package chosen with Browse is served to the player, which fetches it; Get Version
+    ' then names it, and Erase Application removes it again.
     <Test>
     Public Sub LoadApplicationThenEraseIt()
         Dim package As String = Path.Combine(Path.GetTempPath(), "jobsj-app.tgz")
@@ -161,10 +169,20 @@ Public Class JobsJTests
         Dim dlg As DialogLoadXAPP = ProgramHost.WaitForForm(Of DialogLoadXAPP)()
         Try
             StringAssert.EndsWith(PLAYER_IP, ProgramHost.Ui(Function() dlg.cbPlayer.Text))
+            ProgramHost.Post(Sub() dlg.btnBrowse.PerformClick())
+            Dim picker As Form = Nothing
+            Assert.IsTrue(WaitFor(Function()
+                                      picker = ProgramHost.OpenForms(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm")
+                                      Return picker IsNot Nothing
+                                  End Function, 30), "no file dialog was shown")
+            Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+            Dim owner As Object = picker.GetType().GetField("owner", flags).GetValue(picker)
             ProgramHost.Ui(Sub()
-                               dlg.tbApplicationFile.Text = package
-                               dlg.btnLoadApp.PerformClick()
+                               CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(owner), ComboBox).Text = package
+                               CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(owner), Button).PerformClick()
                            End Sub)
+            Assert.IsTrue(WaitFor(Function() dlg.tbApplicationFile.Text = package, 10), "the chosen file is not in the box")
+            ProgramHost.Ui(Sub() dlg.btnLoadApp.PerformClick())
             Assert.IsTrue(WaitFor(Function() dlg.tbMessage.Text.Contains("Load XAPP completed successfully"), 40), ProgramHost.Ui(Function() dlg.tbMessage.Text))
             CollectionAssert.AreEqual(bytes, File.ReadAllBytes(Path.Combine(storage, "xapp", "jobsj-app.tgz")))
 

@@ -76,7 +76,7 @@ Public Class DialogLoadXAPP
     End Sub
 
     Private Sub btnBrowse_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnBrowse.Click
-        Dim OpenFileDialog1 As New OpenFileDialog()
+        Dim OpenFileDialog1 As New System.Windows.Forms.OpenFileDialog()
         OpenFileDialog1.Filter = "MP7XX Application File (*.tgz)|*.tgz"
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
             tbApplicationFile.Text = OpenFileDialog1.FileName

@@ -220,6 +220,7 @@ Partial Public Class TNETLoader
         End Try
 
         htmlSource = reader.ReadToEnd
+        reader.Close()
 
         Return htmlSource
     End Function

@@ -249,7 +249,7 @@ Partial Public Class TNETLoader
                     If TypeOf lz Is LayoutLib.LZVideoMP700 Then
                         Dim lzv As LayoutLib.LZVideoMP700 = DirectCast(lz, LayoutLib.LZVideoMP700)
                         If p.PlayList.PlayList.Count <> 0 Then
-                            lzv.PlaylistName = p.PlayList.PlayListName
+                            lzv.PlaylistName = If(UseSendFile, p.PlayList.PlayListName, MP700_BROWSER_PL)
                             If bUseHDD Then
                                 lzv.StorageDevicesToSearch.Add(LayoutLib.LZVideoMP700.MP7XXStorageDevice.HARD_DRIVE)
                                 lzv.StorageDevicesToSearch.Add(LayoutLib.LZVideoMP700.MP7XXStorageDevice.SD_CARD)
@@ -708,7 +708,8 @@ Partial Public Class TNETLoader
 
                         Dim bSentPlaylist As Boolean = False
                         ' The playlist text is served under the fixed name "h4". The same name is
-                        ' used in the store URL and in the START command when send-file is off.
+                        ' used in the store URL, in the layout's video zone and in the START command
+                        ' when send-file is off.
                         redirector.Add("h4", sPlayList, True)
                         Dim nTries As Integer = 1
                         Do

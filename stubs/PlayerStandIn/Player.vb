@@ -478,7 +478,7 @@ Public Class Player
                     mSlots(0) = New String() {"", "", "Playing", name, StateBrowser.ToString()}
                 Case "schedule"
                     If Not File.Exists(Path.Combine(mediumFolder, "config", name)) Then Return False
-                    mSlots(1) = New String() {name, name, "Playing", name, StateBrowser.ToString()}
+                    mSlots(1) = New String() {name, RunningSchedule(Path.Combine(mediumFolder, "config", name)), "Playing", name, StateBrowser.ToString()}
                 Case "ce7xxapp"
                     ' applications may sit on any medium
                     Dim found As Boolean = False
@@ -492,6 +492,41 @@ Public Class Player
             End Select
             Return True
         End SyncLock
+    End Function
+
+    ' day_item days, Sunday first
+    Private Shared ReadOnly Days As String() = {"su", "m", "tu", "w", "th", "f", "sa"}
+
+    ''' <summary>
+    ''' What a running schedule reports as its playlist name, "<file>*<schedule>*<playlist>*<layout>": the schedule
+    ''' document's name, and the playlist and layout it has at the player's time (clock plus timeZone hours), those of the
+    ''' sched_item that came last (at its start, or at the last of its days and times), else its defaults.
+    ''' </summary>
+    Private Function RunningSchedule(ByVal file As String) As String
+        Dim doc As XElement = XElement.Load(file)
+        Dim clock As Date = New Date(1970, 1, 1).AddSeconds(UnixNow() + mClockOffset + Number("system.timeZone") * 3600)
+        Dim pindex As String = doc.<schedule>.@default_pindex
+        Dim lindex As String = doc.<schedule>.@default_lindex
+        Dim latest As Date = Date.MinValue
+        For Each item As XElement In doc.<schedule>.<sched_item>
+            Dim start As Date = CDate(item.Attribute("start"))
+            If clock < start OrElse clock >= CDate(item.Attribute("end")) Then Continue For
+            Dim at As Date = If(item.<day_item>.Any(), Date.MinValue, start)
+            For Each d As XElement In item.<day_item>
+                Dim hm As String() = d.@time.Split(":"c)
+                Dim t As Date = clock.Date.AddDays(Array.IndexOf(Days, d.@day) - clock.DayOfWeek).AddHours(CInt(hm(0))).AddMinutes(CInt(hm(1)))
+                If t > clock Then t = t.AddDays(-7)
+                If t > at Then at = t
+            Next
+            If at >= start AndAlso at >= latest Then
+                latest = at
+                pindex = item.@pindex
+                lindex = item.@lindex
+            End If
+        Next
+        Dim playlist As XElement = doc.<playlist>.FirstOrDefault(Function(e As XElement) e.@pindex = pindex)
+        Dim layout As XElement = doc.<layout>.FirstOrDefault(Function(e As XElement) e.@lindex = lindex)
+        Return String.Format("{0}*{1}*{2}*{3}", Path.GetFileName(file), doc.@name, If(playlist Is Nothing, "<none>", playlist.@name), If(layout Is Nothing, "<none>", layout.@name))
     End Function
 
     Public Sub StopAll()
