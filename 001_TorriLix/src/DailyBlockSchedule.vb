@@ -20,7 +20,7 @@ Public Class DailyBlockSchedule
         Next
 
         For i As Integer = 0 To mDateStop.Length - 1
-            mDateStop(i) = New DateTime(1, 1, 1, 5, 0, 0)
+            mDateStop(i) = New DateTime(1, 1, 1, 17, 0, 0)
         Next
     End Sub
 
