@@ -110,14 +110,14 @@ Public Class ZENVAFENDataGridView
         CommonNew()
     End Sub
     ''' <summary>
-    ''' The default cell colours are captured here, before any change to SelectionHighLight, so they
+    ''' The default selection colours are captured here, before any change to SelectionHighLight, so they
     ''' can be restored later. DGV must already be set because this reads its style.
     ''' </summary>
     Private Sub CommonNew()
         mCols = New List(Of ColDescriptor)
         mHasSelectBox = False
-        mOriginalDefaultCellForeColor = DGV.DefaultCellStyle.ForeColor
-        mOriginalDefaultCellBackColor = DGV.DefaultCellStyle.BackColor
+        mOriginalDefaultCellForeColor = DGV.DefaultCellStyle.SelectionForeColor
+        mOriginalDefaultCellBackColor = DGV.DefaultCellStyle.SelectionBackColor
     End Sub
     ''' <summary>
     ''' The column can be created and modified by default. Adjust ep on the returned descriptor to
