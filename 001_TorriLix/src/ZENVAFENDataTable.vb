@@ -180,7 +180,7 @@ Public MustInherit Class ZENVAFENDataTable
     ''' </summary>
     Public Sub SetData(ByVal dr As DataRow, ByVal name As String, ByVal value As Object)
         If IsDBNull(dr(name)) = False Then
-            If dr(name) <> value Then
+            If IsDBNull(value) OrElse dr(name) <> value Then
                 dr(name) = value
             End If
         Else
@@ -190,7 +190,7 @@ Public MustInherit Class ZENVAFENDataTable
 
     Public Sub SetData(ByVal dr As DataRow, ByVal colIndex As Integer, ByVal value As Object)
         If IsDBNull(dr(colIndex)) = False Then
-            If dr(colIndex) <> value Then
+            If IsDBNull(value) OrElse dr(colIndex) <> value Then
                 dr(colIndex) = value
             End If
         Else
