@@ -226,9 +226,11 @@ Public Class DBILocal
                 Dim col As DataColumn
                 Dim k As String
                 For Each col In dt.Columns
+                    Dim isKey As Boolean = False
                     For Each k In keyColumn
-                        If (col.ColumnName = k) Then Continue For
+                        If (col.ColumnName = k) Then isKey = True
                     Next
+                    If isKey Then Continue For
                     If (first = False) Then
                         strSQL &= ","
                     Else
@@ -330,6 +332,9 @@ Public Class DBILocal
         Catch ex As System.Exception
             ErrorString = ex.Message
             ret = False
+        Finally
+            dataComm.Dispose()
+            dbconnection.Dispose()
         End Try
         Return ret
     End Function
@@ -348,6 +353,9 @@ Public Class DBILocal
         Catch ex As System.Exception
             ErrorString = " Failed to calculate rowCount " & dt.TableName & ": " & ex.Message
             ret = False
+        Finally
+            dataComm.Dispose()
+            dbconnection.Dispose()
         End Try
         Return ret
     End Function
@@ -375,6 +383,9 @@ Public Class DBILocal
         Catch ex As System.Exception
             ErrorString = " Failed to calculate count for " & tablename & ": " & ex.Message
             ret = False
+        Finally
+            dataComm.Dispose()
+            dbconnection.Dispose()
         End Try
         Return ret
     End Function
