@@ -59,7 +59,7 @@ Public Class ZENVAFENTimeZone
                 Return TimeSpan.FromHours(-5)
             Case "Central"
                 Return TimeSpan.FromHours(-6)
-            Case "Mountain"
+            Case "Mountain", "Mountain(Arizona)"
                 Return TimeSpan.FromHours(-7)
             Case "Pacific"
                 Return TimeSpan.FromHours(-8)
@@ -96,21 +96,22 @@ Public Class ZENVAFENTimeZone
         End Select
     End Function
     Public Shared Function IsDSTByUTC(ByVal tz As String, ByVal compareUTCDate As Date) As Boolean
-        ' Only the standard offset is added, never DSTOffset. The 02:00 checks therefore see
-        ' standard time. For example, 07:00 UTC in Eastern becomes 02:00.
+        ' The standard offset is added first, so the 02:00 start check sees standard time.
+        ' For example, 07:00 UTC in Eastern becomes 02:00. The end check also adds DSTOffset,
+        ' so it sees daylight time.
         Dim compareDate As Date = compareUTCDate + UTCOffset(tz)
         Select Case tz
             Case "Mountain(Arizona)"
                 Return False
             Case Else
-                Return IsDST_USRule(compareDate)
+                Return IsDST_USRule(compareDate) AndAlso IsDST_USRule(compareDate + DSTOffset(tz))
         End Select
     End Function
 
     ''' <summary>
     ''' US rule: from the second Sunday of March to the first Sunday of November, switching at
     ''' 02:00. April to October is always true, and December to February always false. The
-    ''' transition days are found in the current calendar year, not in compareDate's year.
+    ''' transition days are found in compareDate's year.
     ''' </summary>
     Private Shared Function IsDST_USRule(ByVal compareDate As Date) As Boolean
         Dim dstBeginMonth As Integer = 3
@@ -126,7 +127,7 @@ Public Class ZENVAFENTimeZone
             Return False
         End If
         If compareDate.Month = dstBeginMonth Then
-            Dim dt As Date = getDateByMonthWeekWeekday(dstBeginMonth, dstBeginWeek, dstBeginDOW)
+            Dim dt As Date = New ZENVAFENTimeZone().FindTheNthSpecificWeekday(compareDate.Year, dstBeginMonth, dstBeginWeek, CType(dstBeginDOW, DayOfWeek))
             If compareDate.Day < dt.Day Then
                 Return False
             End If
@@ -140,7 +141,7 @@ Public Class ZENVAFENTimeZone
             Return True
         End If
         ' 11;1;0
-        Dim dtEnd As Date = getDateByMonthWeekWeekday(dstEndMonth, dstEndWeek, dstEndDOW)
+        Dim dtEnd As Date = New ZENVAFENTimeZone().FindTheNthSpecificWeekday(compareDate.Year, dstEndMonth, dstEndWeek, CType(dstEndDOW, DayOfWeek))
         If compareDate.Day < dtEnd.Day Then
             Return True
         End If
@@ -224,7 +225,7 @@ Public Class ZENVAFENTimeZone
         '*********************************************************************
         If (month < 1) OrElse (month > 12) Then
             Throw New ArgumentOutOfRangeException("Invalid month value.")
-        ElseIf (nth < 0) OrElse (nth > 5) Then
+        ElseIf (nth < 1) OrElse (nth > 5) Then
             Throw New ArgumentOutOfRangeException("Invalid nth value.")
         End If
 
@@ -232,7 +233,7 @@ Public Class ZENVAFENTimeZone
         While date_requested.DayOfWeek <> day_of_the_week
             date_requested = date_requested.AddDays(1)
         End While
-        If date_requested.Month <> month Then
+        If date_requested.AddDays((nth - 1) * 7).Month <> month Then
             Throw New ArgumentOutOfRangeException( _
                         "The given month has less than " + _
                          nth.ToString + " " + day_of_the_week.ToString + "s")
