@@ -55,6 +55,7 @@ Public Class ButtonUtil
             Catch ex As Exception
                 'record a fail message
                 errList.Add("Unable to create " & DestinationPlaylistSubDir)
+                If System.IO.Directory.Exists(temporary_layout_directory) Then Util.DeleteDirAndSubDirs(temporary_layout_directory)
                 Return False
             End Try
         End If
@@ -67,6 +68,7 @@ Public Class ButtonUtil
             Catch ex As Exception
                 'record a fail message
                 errList.Add("Unable to create " & DestinationHtmlSubDir)
+                If System.IO.Directory.Exists(temporary_layout_directory) Then Util.DeleteDirAndSubDirs(temporary_layout_directory)
                 Return False
             End Try
         End If
@@ -79,6 +81,7 @@ Public Class ButtonUtil
             Catch ex As Exception
                 'record a fail message
                 errList.Add("Unable to create " & DestinationConfigSubDir)
+                If System.IO.Directory.Exists(temporary_layout_directory) Then Util.DeleteDirAndSubDirs(temporary_layout_directory)
                 Return False
             End Try
         End If
