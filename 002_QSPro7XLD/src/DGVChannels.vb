@@ -25,8 +25,12 @@ Public Class DGVChannels
         Dim f_edit As String = path & "/Img/edit_icon.png"
 
         ' A missing icon file throws here, so the grid cannot be built without the Img folder.
-        deleteImage = ScaleImage(0.7, New Bitmap(f_delete))
-        editImage = ScaleImage(0.7, New Bitmap(f_edit))
+        Using src_delete As New Bitmap(f_delete)
+            deleteImage = ScaleImage(0.7, src_delete)
+        End Using
+        Using src_edit As New Bitmap(f_edit)
+            editImage = ScaleImage(0.7, src_edit)
+        End Using
         AddDBColumn(DTChannelInfo.cIndex.channel_name.ToString, tbl, "Channel Name", 90)
         AddDBColumn(DTChannelInfo.cIndex.channel_type.ToString, tbl, "Type", 40)
         AddDBColumn(DTChannelInfo.cIndex.description.ToString, tbl, "Description", 130)
@@ -88,6 +92,8 @@ Public Class DGVChannels
         gr_dest.DrawImage(bm_source, 0, 0,
             bm_dest.Width + 1,
             bm_dest.Height + 1)
+
+        gr_dest.Dispose()
 
         ' Return the result.
         Return bm_dest
