@@ -39,9 +39,15 @@ Public Class DGVPlaylists
         Dim copyImageFilePath As String = ApplicationStartupPath & "/Img/copy_icon.png"
 
         'Scale images
-        deleteImage = DGVPlaylists.ScaleImage(0.7F, New Bitmap(deleteImageFilePath))
-        editImage = DGVPlaylists.ScaleImage(0.7F, New Bitmap(editImageFilePath))
-        copyImage = DGVPlaylists.ScaleImage(0.7F, New Bitmap(copyImageFilePath))
+        Using srcBitmap As New Bitmap(deleteImageFilePath)
+            deleteImage = DGVPlaylists.ScaleImage(0.7F, srcBitmap)
+        End Using
+        Using srcBitmap As New Bitmap(editImageFilePath)
+            editImage = DGVPlaylists.ScaleImage(0.7F, srcBitmap)
+        End Using
+        Using srcBitmap As New Bitmap(copyImageFilePath)
+            copyImage = DGVPlaylists.ScaleImage(0.7F, srcBitmap)
+        End Using
 
         ' Playlist Name
         AddDBColumn(DTPlaylistInfo.cIndex.playlist_name.ToString, tbl, "Playlist Name", 70)
@@ -104,10 +110,11 @@ Public Class DGVPlaylists
     Public Shared Function ScaleImage(ByVal scale_factor As Single, ByVal bm_source As Bitmap) As Bitmap
         Dim bm_dest As New Bitmap(CInt(Math.Round(bm_source.Width * scale_factor)), _
             CInt(Math.Round(bm_source.Height * scale_factor)))
-        Dim gr_dest As Graphics = Graphics.FromImage(bm_dest)
-        ' Drawing one pixel wider and taller fills the right and bottom edges. The overshoot is
-        ' clipped.
-        gr_dest.DrawImage(bm_source, 0, 0, bm_dest.Width + 1, bm_dest.Height + 1)
+        Using gr_dest As Graphics = Graphics.FromImage(bm_dest)
+            ' Drawing one pixel wider and taller fills the right and bottom edges. The overshoot is
+            ' clipped.
+            gr_dest.DrawImage(bm_source, 0, 0, bm_dest.Width + 1, bm_dest.Height + 1)
+        End Using
         Return bm_dest
     End Function
 
