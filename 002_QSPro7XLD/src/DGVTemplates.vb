@@ -37,10 +37,16 @@ Public Class DGVTemplates
         Dim copyImageFilePath As String = ApplicationStartupPath & "/Img/copy_icon.png"
 
         'Scale images
-        deleteImage = DGVTemplates.ScaleImage(0.7F, New Bitmap(deleteImageFilePath))
+        Using deleteSrc As New Bitmap(deleteImageFilePath)
+            deleteImage = DGVTemplates.ScaleImage(0.7F, deleteSrc)
+        End Using
         ' At 0.7, a 32×32 icon becomes 22×22, because 22.4 is rounded.
-        editImage = DGVTemplates.ScaleImage(0.7F, New Bitmap(editImageFilePath))
-        copyImage = DGVTemplates.ScaleImage(0.7F, New Bitmap(copyImageFilePath))
+        Using editSrc As New Bitmap(editImageFilePath)
+            editImage = DGVTemplates.ScaleImage(0.7F, editSrc)
+        End Using
+        Using copySrc As New Bitmap(copyImageFilePath)
+            copyImage = DGVTemplates.ScaleImage(0.7F, copySrc)
+        End Using
 
         'No Preview Image
         Dim noPreviewImageFilePath As String = ApplicationStartupPath & "/Img/nopreview.gif"
@@ -126,6 +132,7 @@ Public Class DGVTemplates
         ' Drawing one pixel wider and taller than the target fills the right and bottom edges. The
         ' extra pixel falls outside the bitmap and is clipped.
         gr_dest.DrawImage(bm_source, 0, 0, bm_dest.Width + 1, bm_dest.Height + 1)
+        gr_dest.Dispose()
         Return bm_dest
     End Function
 End Class
