@@ -42,9 +42,15 @@ Public Class DGVDailySchedules
         Dim copyImgPath As String = appPath & "/Img/copy_icon.png"
 
         ' New Bitmap throws if an icon file is missing under Img, so construction fails.
-        deleteImage = Util.ScaleImage(0.7F, New Bitmap(dbusyImgPath))
-        editImage = Util.ScaleImage(0.7F, New Bitmap(ebusyImgPath))
-        copyImage = Util.ScaleImage(0.7F, New Bitmap(copyImgPath))
+        Using deleteSrc As New Bitmap(dbusyImgPath)
+            deleteImage = Util.ScaleImage(0.7F, deleteSrc)
+        End Using
+        Using editSrc As New Bitmap(ebusyImgPath)
+            editImage = Util.ScaleImage(0.7F, editSrc)
+        End Using
+        Using copySrc As New Bitmap(copyImgPath)
+            copyImage = Util.ScaleImage(0.7F, copySrc)
+        End Using
 
         'Init data view
         AddDBColumn(DTDailySchedules.cIndex.start_time.ToString, table_name, "Start Time", 35)

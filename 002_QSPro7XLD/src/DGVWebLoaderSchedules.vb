@@ -38,9 +38,15 @@ Public Class DGVWebLoaderSchedules
 
 		' Icons load from the Img folder beside the executable, so construction fails if any file
 		' is missing.
-		deleteImage = ScaleImage(0.7, New Bitmap(deleteImgPath))
-		editImage = ScaleImage(0.7, New Bitmap(editImgPath))
-		copyImage = ScaleImage(0.7, New Bitmap(copyImgPath))
+		Using deleteSrc As New Bitmap(deleteImgPath)
+			deleteImage = ScaleImage(0.7, deleteSrc)
+		End Using
+		Using editSrc As New Bitmap(editImgPath)
+			editImage = ScaleImage(0.7, editSrc)
+		End Using
+		Using copySrc As New Bitmap(copyImgPath)
+			copyImage = ScaleImage(0.7, copySrc)
+		End Using
 
 		Me.AddDBColumn(DTWebLoaderSchedule.cIndex.playlist_name.ToString, tblName, "Playlist", 43)
 		Me.AddDBColumn(DTWebLoaderSchedule.cIndex.layout_name.ToString, tblName, "Layout", 43)
@@ -87,10 +93,11 @@ Public Class DGVWebLoaderSchedules
 		Dim bm_dest As New Bitmap(CInt(bm_source.Width * scale_factor), CInt(bm_source.Height * scale_factor))
 
 		' Make the Graphics object.
-		Dim gr_dest As Graphics = Graphics.FromImage(bm_dest)
+		Using gr_dest As Graphics = Graphics.FromImage(bm_dest)
 
-		' Draw the scaled image.
-		gr_dest.DrawImage(bm_source, 0, 0, bm_dest.Width + 1, bm_dest.Height + 1)
+			' Draw the scaled image.
+			gr_dest.DrawImage(bm_source, 0, 0, bm_dest.Width + 1, bm_dest.Height + 1)
+		End Using
 
 		' Return the result.
 		Return bm_dest

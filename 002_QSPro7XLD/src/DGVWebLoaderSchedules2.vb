@@ -38,9 +38,15 @@ Public Class DGVWebLoaderSchedules2
         Dim ebusyImgPath As String = appPath & "/Img/edit_icon.png"
         Dim copyImgPath As String = appPath & "/Img/copy_icon.png"
 
-        deleteImage = Util.ScaleImage(0.7F, New Bitmap(dbusyImgPath))
-        editImage = Util.ScaleImage(0.7F, New Bitmap(ebusyImgPath))
-        copyImage = Util.ScaleImage(0.7F, New Bitmap(copyImgPath))
+        Using deleteSrc As New Bitmap(dbusyImgPath)
+            deleteImage = Util.ScaleImage(0.7F, deleteSrc)
+        End Using
+        Using editSrc As New Bitmap(ebusyImgPath)
+            editImage = Util.ScaleImage(0.7F, editSrc)
+        End Using
+        Using copySrc As New Bitmap(copyImgPath)
+            copyImage = Util.ScaleImage(0.7F, copySrc)
+        End Using
 
         'Init data view
         AddDBColumn(DTWebLoaderSchedule2.cIndex.start_date.ToString, table_name, "Start", 35)
