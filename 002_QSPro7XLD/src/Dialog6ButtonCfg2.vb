@@ -269,10 +269,10 @@ Public Class Dialog6ButtonCfg2
             '
             '   attempt to write the file
             Try
-                Dim streamwriter As System.IO.StreamWriter
-                streamwriter = New System.IO.StreamWriter(saveFileDialog1.FileName)
-                streamwriter.Write(sVideoCfgFile)
-                streamwriter.Close()
+                Using streamwriter As New System.IO.StreamWriter(saveFileDialog1.FileName)
+                    streamwriter.Write(sVideoCfgFile)
+                    streamwriter.Close()
+                End Using
             Catch e1 As Exception
                 MsgBox.Show(Me, "File write error: " & e1.Message, "", MessageBoxButtons.OK)
             End Try
