@@ -847,9 +847,9 @@ getout:
                     Case MP400ACommander.Commands.run_snmp_set_command.ToString()
                         Dim snmp As MP400ACommander.args_run_snmp_set_command = CType(ud.args, MP400ACommander.args_run_snmp_set_command)
                         CodeProject.Dialog.MsgBox.Show(Me, "Set command failed!", "")
-                    Case MP400ACommander.Commands.SystemReboot
-                    Case MP400ACommander.Commands.ChangeIP
-                    Case MP400ACommander.Commands.SystemUpdate
+                    Case MP400ACommander.Commands.SystemReboot.ToString()
+                    Case MP400ACommander.Commands.ChangeIP.ToString()
+                    Case MP400ACommander.Commands.SystemUpdate.ToString()
 
 
                 End Select
@@ -858,9 +858,9 @@ getout:
                 Select Case ms.command_name
                     Case MP400ACommander.Commands.run_download.ToString()
                     Case MP400ACommander.Commands.GetDeviceInfo.ToString()
-                    Case MP400ACommander.Commands.SystemReboot
-                    Case MP400ACommander.Commands.ChangeIP
-                    Case MP400ACommander.Commands.SystemUpdate
+                    Case MP400ACommander.Commands.SystemReboot.ToString()
+                    Case MP400ACommander.Commands.ChangeIP.ToString()
+                    Case MP400ACommander.Commands.SystemUpdate.ToString()
                 End Select
             ' A get result does not clear the busy state; that waits for the end-of-command
             ' status.
