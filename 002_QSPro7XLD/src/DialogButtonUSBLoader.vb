@@ -30,7 +30,7 @@ Public Class DialogButtonUSBLoader
 
     Private Sub btnCopyToFlashDrive_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCopyToFlashDrive.Click
 
-        Dim FBD As New FolderBrowserDialog
+        Using FBD As New FolderBrowserDialog
 
         FBD.ShowNewFolderButton = True
         FBD.Description = "Select empty SD card (or empty folder) where button configuration and video files are to be copied."
@@ -43,6 +43,7 @@ Public Class DialogButtonUSBLoader
                 DoCopy(FBD.SelectedPath)
             End If
         End If
+        End Using
     End Sub
 
     Private Sub DoCopy(DestDir As String)

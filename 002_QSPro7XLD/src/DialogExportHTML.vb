@@ -42,7 +42,7 @@ Public Class DialogExportHTML
             Return
         End If
 
-        Dim fbd As New FolderBrowserDialog
+        Using fbd As New FolderBrowserDialog
         fbd.Description = "Folder for the website of " & layoutName
         If fbd.ShowDialog(Me) <> DialogResult.OK Then Return
 
@@ -79,6 +79,7 @@ Public Class DialogExportHTML
         Else
             CodeProject.Dialog.MsgBox.Show(Me, "Export failed, " & errstr, "")
         End If
+        End Using
     End Sub
 
     Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click

@@ -153,7 +153,7 @@ Public Class DialogFileManager
     ''' picked here.
     ''' </summary>
     Private Sub btnCopyToPC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCopyToPC.Click
-        Dim fbd As New FolderBrowserDialog
+        Using fbd As New FolderBrowserDialog
         fbd.Description = "Folder for the files copied from the player"
         If fbd.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then Return
 
@@ -169,6 +169,7 @@ Public Class DialogFileManager
             args.bAutoDetectServerIP = False
         End If
         RunLoaderCommand("Copy Files to PC", TNETLoader.Commands.upload_files, args)
+        End Using
     End Sub
 
     ''' <summary>

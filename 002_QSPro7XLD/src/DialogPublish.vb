@@ -222,7 +222,7 @@ Public Class DialogPublish
     ''' </summary>
     Private Sub btnCopyToFlashDrive_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCopyToFlashDrive.Click
 
-        Dim folderDlg As New FolderBrowserDialog()
+        Using folderDlg As New FolderBrowserDialog()
         folderDlg.ShowNewFolderButton = True
         folderDlg.Description = "Select a Folder, SD Card , or USB Flash Drive where video and layout files are to be copied."
         folderDlg.SelectedPath = LastFolderSupport.GetLastFolder(My.Settings.LastFolder_Publish)
@@ -259,6 +259,7 @@ Public Class DialogPublish
             End If
 
         End If
+        End Using
     End Sub
 
     Private Sub DoCopy(ByVal DestDir As String)
