@@ -302,17 +302,17 @@ Public Class DialogCE7XXApps
         Dim xMessage As String = String.Format("xmCommand:CE7XXAPP_DELETE({0})", selected)
         Dim IP As String = ""
         If (GetPlayerIP(IP) = True) Then
-            DoXMCommand(IP, xMessage, AddressOf DeleteSelectedCallback, Nothing)
+            DoXMCommand(IP, xMessage, AddressOf DeleteSelectedCallback, selected)
         End If
     End Sub
 
     ''' <summary>
-    ''' Removes whatever is selected when the reply arrives. That is not necessarily the name that
-    ''' was sent, because the list box stays enabled during the command.
+    ''' Removes the name that was sent, passed as userData, not whatever is selected when the reply
+    ''' arrives, because the list box stays enabled during the command.
     ''' </summary>
     Private Sub DeleteSelectedCallback(ByVal resultMessage As String, ByVal gotError As Boolean, ByVal errorMessage As String, ByVal userData As Object)
         If (gotError = False) Then
-            Dim selected As String = CType(lbAllApps.SelectedItem, String)
+            Dim selected As String = CType(userData, String)
             If (IsNothing(selected) = False) Then
                 lbAllApps.Items.Remove(selected)
             End If
@@ -630,11 +630,11 @@ Public Class DialogCE7XXApps
     End Sub
 
     ''' <summary>
-    ''' Shows the list selection at reply time, not the name passed as userData.
+    ''' Shows the name passed as userData, not the list selection at reply time.
     ''' </summary>
     Private Sub SetAsStartUpCallback(ByVal resultMessage As String, ByVal gotError As Boolean, ByVal errorMessage As String, ByVal userData As Object)
         If (gotError = False) Then
-            Dim selected As String = CType(lbAllApps.SelectedItem, String)
+            Dim selected As String = CType(userData, String)
             If (IsNothing(selected) = False) Then
                 tbStartUp.Text = selected
             End If
