@@ -22,7 +22,7 @@ Public Class DialogDailyScheduleCopy
     ' dialog and display it.  It returns the picked day 
     ' if the DialogResult is DialogResult.OK.
     Public Shared Function RunDialog(ByVal titleText As String, ByVal DisabledDay As String) As String
-        Dim newDialog As New DialogDailyScheduleCopy()
+        Using newDialog As New DialogDailyScheduleCopy()
         newDialog.Text = titleText
         ' The match ignores case, and DisabledDay must not be Nothing. A name that matches no
         ' weekday leaves all seven buttons enabled.
@@ -49,6 +49,7 @@ Public Class DialogDailyScheduleCopy
         Else
             Return ""
         End If
+        End Using
     End Function
 
     Private Sub btnSunday_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSunday.Click
