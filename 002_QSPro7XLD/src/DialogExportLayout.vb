@@ -68,7 +68,7 @@ Public Class DialogExportLayout
             savefile.OverwritePrompt = True
             If savefile.ShowDialog = DialogResult.OK Then
                 Dim ldFileString As String = Nothing
-                ldFileString = CType(drv(3), String)
+                If Not IsDBNull(drv(3)) Then ldFileString = CType(drv(3), String)
                 If IsNothing(ldFileString) Then
                     CodeProject.Dialog.MsgBox.Show(Me, "Unable to read from designer file from database")
                     Return
@@ -109,8 +109,9 @@ Public Class DialogExportLayout
     End Sub
 
     Public Shared Function ShowExportDialog(dm As DataManagerQS) As DialogResult
-        Dim dlg As New DialogExportLayout(dm)
-        Return dlg.ShowDialog
+        Using dlg As New DialogExportLayout(dm)
+            Return dlg.ShowDialog
+        End Using
     End Function
 
     Private Sub DialogExportLayout_Load(sender As Object, e As EventArgs) Handles MyBase.Load
