@@ -25,7 +25,7 @@ Public Class DialogPlayListEditor2
 
     Private mNothingToDeleteCaption As String = MSG_NOTHING_TO_DELETE
 
-    Private mNothingToEditCaption As String = MSG_NOTHING_TO_DELETE
+    Private mNothingToEditCaption As String = MSG_NOTHING_TO_EDIT
 
 
     Private mDataManager As DataManagerQS
@@ -741,6 +741,11 @@ Public Class DialogPlayListEditor2
             CDGV.CCMDT.Table.RejectChanges()
             Return False
         End If
+        If Not Me.mDataManager.DataTablePlayerInfo.ApplyChangesToDB(errstr) Then
+            CodeProject.Dialog.MsgBox.Show(Me, "Database error!" & errstr, "")
+            Me.mDataManager.DataTablePlayerInfo.Table.RejectChanges()
+            Return False
+        End If
         Return True
     End Function
     Public Sub DeleteSelectedRows(ByVal CDGV As TorriLix.ZENVAFENDataGridView) Implements IDGVEditor.DeleteSelectedRows
@@ -1379,6 +1384,9 @@ Public Class DialogPlayListEditor2
                 Exit For
             End If
         Next
+        c2prv.Dispose()
+        ndPrev.Dispose()
+        mP.Dispose()
         ' The stored preview ID column (4) is replaced, and changes are rejected if the write
         ' fails.
         Dim bimg = CreatePlaylistPreview(sarr, Color.Green)
@@ -1402,6 +1410,7 @@ Public Class DialogPlayListEditor2
 
         ' An empty list returns the fixed no-playlist image instead of a zero-width panel.
         If bList.Count = 0 Then
+            imgContinue.Dispose()
             Return New Bitmap(System.Windows.Forms.Application.StartupPath & _
                                       "/Img/noPLpreview.jpg")
 
@@ -1440,7 +1449,9 @@ Public Class DialogPlayListEditor2
         End If
 
 
-        Return ddp.GenerateBitmapImage(PW, PH, Color.Black)
+        Dim result As Bitmap = ddp.GenerateBitmapImage(PW, PH, Color.Black)
+        imgContinue.Dispose()
+        Return result
     End Function
 
 
