@@ -62,7 +62,7 @@ Public Class DialogPreviewGenerate
         pbNewPreview.Image = pbCurrentPreview.Image
 
         ' Each showing starts again at set 0 with no thumbnails.
-        FlowLayoutPanel1.Controls.Clear()
+        ClearThumbnails()
         mPreviewSet = 0
         btnGeneratePreviews.Text = "Generate Previews"
         btnGeneratePreviews.Enabled = True 'so they can regenerate
@@ -100,8 +100,21 @@ Public Class DialogPreviewGenerate
     ''' The set index is kept, so the next batch continues from the current set.
     ''' </summary>
     Private Sub btnClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
-        FlowLayoutPanel1.Controls.Clear()
+        ClearThumbnails()
         btnGeneratePreviews.Enabled = True
+    End Sub
+
+    Private Sub ClearThumbnails()
+        Dim thumbs As New List(Of Control)
+        For Each c As Control In FlowLayoutPanel1.Controls
+            thumbs.Add(c)
+        Next
+        FlowLayoutPanel1.Controls.Clear()
+        ' The images belong to the preview manager (a picked one becomes the video's preview), so
+        ' only the picture boxes are disposed.
+        For Each c As Control In thumbs
+            c.Dispose()
+        Next
     End Sub
 
     Private Sub pbCurrentPreview_Click(ByVal sender As Object, ByVal e As EventArgs) Handles pbCurrentPreview.Click
