@@ -31,7 +31,7 @@ Public Class DialogScheduleEditor2
     Private mCreateRowCaption As String = "New Schedule"
     Private mOkayToDeleteCaption As String = "Are you sure you want to delete the selected item(s)?"
     Private mNothingToDeleteCaption As String = MSG_NOTHING_TO_DELETE
-    Private mNothingToEditCaption As String = MSG_NOTHING_TO_DELETE
+    Private mNothingToEditCaption As String = MSG_NOTHING_TO_EDIT
 
     Dim mDataManager As DataManagerQS
     Dim schedRow As DataRow
