@@ -38,7 +38,7 @@ Public Class DialogButtonUSBLoader
             Dim DirInfo As New DirectoryInfo(FBD.SelectedPath)
             ' OrElse skips the warning when no file exists anywhere under the folder. Any answer
             ' except Cancel goes ahead with publishing.
-            If DirInfo.GetFiles("*.*", SearchOption.AllDirectories).Length = 0 OrElse _
+            If DialogSchedulePublish.GetAccessibleFiles(DirInfo).Count = 0 OrElse _
                 MsgBox.Show(Me, "Warning! Destination contains files. Some files may be overwritten.", "", MessageBoxButtons.OKCancel) <> DialogResult.Cancel Then
                 DoCopy(FBD.SelectedPath)
             End If

@@ -217,8 +217,8 @@ Public Class DialogPublish
     End Sub
 
     ''' <summary>
-    ''' Lists the destination recursively only to decide whether to warn about overwriting. Any
-    ''' error while listing, such as a missing drive or denied access, aborts before copying.
+    ''' Lists the destination recursively, skipping unreadable folders, only to decide whether to warn
+    ''' about overwriting. Any other error while listing, such as a missing drive, aborts before copying.
     ''' </summary>
     Private Sub btnCopyToFlashDrive_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCopyToFlashDrive.Click
 
@@ -233,7 +233,7 @@ Public Class DialogPublish
             Dim fileList() As FileInfo = Nothing
 
             Try
-                fileList = dirinfo.GetFiles("*.*", IO.SearchOption.AllDirectories)
+                fileList = DialogSchedulePublish.GetAccessibleFiles(dirinfo).ToArray()
             Catch ex As Exception
                 MsgBox.Show(Me, String.Format("Error! {0}", ex.Message))
                 Exit Sub

@@ -103,7 +103,7 @@ Public Class DialogSchedulePublish
 
     Private Sub btnCopyToFlashDrive_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPublish.Click
 
-        Dim FBD As New FolderBrowserDialog
+        Using FBD As New FolderBrowserDialog
 
         FBD.ShowNewFolderButton = True
         FBD.Description = "Select empty SD card (or empty folder) where schedule and video and layout files are to be copied."
@@ -115,7 +115,7 @@ Public Class DialogSchedulePublish
             Dim di As New IO.DirectoryInfo(FBD.SelectedPath)
 
             ' A file at any depth, including in subfolders, triggers the overwrite warning.
-            Dim fiArr As IO.FileInfo() = di.GetFiles("*.*", IO.SearchOption.AllDirectories)
+            Dim fiArr As IO.FileInfo() = GetAccessibleFiles(di).ToArray()
 
             ' has at least one file
             If fiArr.Length <> 0 Then
@@ -147,9 +147,23 @@ Public Class DialogSchedulePublish
             m_LastRoot = FBD.SelectedPath
 
         End If
+        End Using
 
     End Sub
 
+
+    ' Lists files at any depth, skipping folders that cannot be read.
+    Friend Shared Function GetAccessibleFiles(ByVal di As IO.DirectoryInfo) As List(Of IO.FileInfo)
+        Dim files As New List(Of IO.FileInfo)
+        Try
+            files.AddRange(di.GetFiles("*.*"))
+            For Each subDir As IO.DirectoryInfo In di.GetDirectories()
+                files.AddRange(GetAccessibleFiles(subDir))
+            Next
+        Catch ex As UnauthorizedAccessException
+        End Try
+        Return files
+    End Function
 
     ' Converts from something like "abc.xml - 7/7/2009 9:03:18 PM" to "abc.xml"
     Private Function GetPLNameFromFriendlyName(ByVal FriendlyName As String) As String
@@ -328,6 +342,10 @@ Public Class DialogSchedulePublish
         Dim log As New List(Of String)
 
         ' Find the schedule
+        If IsNothing(Me.cboxSchedule.SelectedItem) Then
+            Dim resNone As DialogResult = CodeProject.Dialog.MsgBox.Show("Schedule not found, publish failed!", "")
+            Return False
+        End If
         Dim plFriendlyName As String = CType(Me.cboxSchedule.SelectedItem, CBoxItem).Name
         Dim plName As String = plFriendlyName
 
@@ -410,6 +428,7 @@ Public Class DialogSchedulePublish
 
                 Catch ex As Exception
                     log.Add(String.Format("Failed to create {0} directory: ", pictureDirectory))
+                    dirCreate = True
 
                 End Try
 
