@@ -257,7 +257,14 @@ Public Class DialogSetVideoOutput
         Dim rd As New TNETLoader.ResolutionData()
         rd.NewResolution = res.Value
         Dim p As New List(Of PlayerObj)
-        p.Add(pi.PlayerObject)
+        If m_bMultiMode Then
+            p.AddRange(m_players)
+        ElseIf pi Is Nothing Then
+            EnableActions(True)
+            Return
+        Else
+            p.Add(pi.PlayerObject)
+        End If
         rd.players = p
         rd.bReboot = False
 
@@ -381,7 +388,7 @@ Public Class DialogSetVideoOutput
     Public Sub SetCurrentRes(ByVal res As Integer)
         txtCurrentRes.Text = GetResolutionText(res)
         Dim pi As PlayerItem = cbPlayer.SelectedItem
-        pi.CurrentRes = txtCurrentRes.Text
+        If pi IsNot Nothing Then pi.CurrentRes = txtCurrentRes.Text
     End Sub
 
     ''' <summary>
@@ -480,7 +487,14 @@ Public Class DialogSetVideoOutput
         End If
 
         Dim p As New List(Of PlayerObj)
-        p.Add(pi.PlayerObject)
+        If m_bMultiMode Then
+            p.AddRange(m_players)
+        ElseIf pi Is Nothing Then
+            EnableActions(True)
+            Return
+        Else
+            p.Add(pi.PlayerObject)
+        End If
         rd.players = p
         rd.bReboot = False
         ' Tag comes back in CompleteStatus.Tag, and ExtStatusTLEvent shows it through
@@ -562,7 +576,7 @@ Public Class DialogSetVideoOutput
     Public Sub SetCurrentBrowserRes(ByVal res As Integer)
         tbBrowserRes.Text = GetBrowserResolutionText(res)
         Dim pi As PlayerItem = cbPlayer.SelectedItem
-        pi.CurrentBrowser = tbBrowserRes.Text
+        If pi IsNot Nothing Then pi.CurrentBrowser = tbBrowserRes.Text
     End Sub
 
 End Class
