@@ -66,13 +66,21 @@ Public Class DialogStatus
         If Me.InvokeRequired Then
             Invoke(New OverwriteLastLineDelegate(AddressOf OverwriteLastLine), New Object() {msg, NoCR})
         Else
+            'select the last line (with its line break, if any) so it can be replaced
+            Dim txt As String = TextBox1.Text
+            Dim lineEnd As Integer = txt.Length
+            If txt.EndsWith(vbCrLf, StringComparison.Ordinal) Then lineEnd -= 2
+            Dim crlf As Integer = If(lineEnd > 0, txt.LastIndexOf(vbCrLf, lineEnd - 1, StringComparison.Ordinal), -1)
+            Dim lineStart As Integer = If(crlf < 0, 0, crlf + 2)
+            TextBox1.Select(lineStart, txt.Length - lineStart)
             If NoCR Then
-                'append to the current line
-                TextBox1.AppendText(msg)
+                'replace the last line, leaving it open
+                TextBox1.SelectedText = msg
             Else
-                'add a new line
-                TextBox1.AppendText(msg & vbCrLf)
+                'replace the last line and end it
+                TextBox1.SelectedText = msg & vbCrLf
             End If
+            TextBox1.ScrollToCaret()
         End If
     End Sub
 
