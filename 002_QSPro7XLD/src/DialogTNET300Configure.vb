@@ -327,8 +327,13 @@ Public Class DialogTNET300Configure
         resData.NewResolution = ri.Value
 
         Dim players As New List(Of PlayerObj)
-        ' Only the one player selected in the combo box is sent.
-        players.Add(pi.PlayerObject)
+        ' In multi-player mode the preset players are sent, otherwise only the one selected in
+        ' the combo box.
+        If Me.m_bMultiMode Then
+            players.AddRange(m_players)
+        Else
+            players.Add(pi.PlayerObject)
+        End If
 
         resData.players = players
         resData.bReboot = False
@@ -456,7 +461,9 @@ Public Class DialogTNET300Configure
 
         Me.txtCurrentRes.Text = Me.GetResolutionText(res)
         Dim pi As PlayerItem = CType(Me.cbPlayer.SelectedItem, PlayerItem)
-        pi.CurrentRes = Me.txtCurrentRes.Text
+        If pi IsNot Nothing Then
+            pi.CurrentRes = Me.txtCurrentRes.Text
+        End If
     End Sub
 
     Private Sub DialogTNET300Configure_Shown(sender As System.Object, e As System.EventArgs) Handles MyBase.Shown
