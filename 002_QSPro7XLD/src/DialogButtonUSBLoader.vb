@@ -128,13 +128,15 @@ Public Class DialogButtonUSBLoader
 
     Private Sub CopyFileWithProgress(src As String, dest As String)
 
-        Dim srcStream = New FileStream(src, FileMode.Open)       ' Src FileStream
-        Dim destStream = New FileStream(dest, FileMode.Create)   ' Dest FileStream
+        Using srcStream = New FileStream(src, FileMode.Open)     ' Src FileStream
+        Using destStream = New FileStream(dest, FileMode.Create) ' Dest FileStream
         Dim fileLen As Long = srcStream.Length - 1
         For I = 0 To fileLen
             destStream.WriteByte(CByte(srcStream.ReadByte))      ' Copy Byte
             If I Mod 1000 = 0 Then UpdateProgress(CInt(I * 100 / fileLen))
         Next
+        End Using
+        End Using
     End Sub
 
     Private Delegate Sub UpdateProgressDelgate(percent As Integer)

@@ -815,8 +815,8 @@ Public Class DialogPublish
 
     Private Sub CopyFileWithProgress(ByVal src As String, ByVal dest As String)
 
-        Dim sourcestream As New FileStream(src, FileMode.Open)
-        Dim deststream As New FileStream(dest, FileMode.Create)
+        Using sourcestream As New FileStream(src, FileMode.Open)
+        Using deststream As New FileStream(dest, FileMode.Create)
         '// get the total streamlength
         Dim TotalStreamlength As Long = sourcestream.Length - 1
         For StreamPos As Long = 0 To TotalStreamlength
@@ -825,6 +825,8 @@ Public Class DialogPublish
                 UpdateProgress(CInt(((StreamPos * 100) / (TotalStreamlength))))
             End If
         Next
+        End Using
+        End Using
     End Sub
 
     ''' <summary>

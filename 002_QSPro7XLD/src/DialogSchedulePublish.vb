@@ -226,8 +226,8 @@ Public Class DialogSchedulePublish
 
     Private Sub CopyFileWithProgress(ByVal src As String, ByVal dest As String)
 
-        Dim sr As New IO.FileStream(src, IO.FileMode.Open)
-        Dim ds As New IO.FileStream(dest, IO.FileMode.Create)
+        Using sr As New IO.FileStream(src, IO.FileMode.Open)
+        Using ds As New IO.FileStream(dest, IO.FileMode.Create)
 
         Dim sz As Long = sr.Length - 1
 
@@ -240,6 +240,8 @@ Public Class DialogSchedulePublish
             End If
 
         Next
+        End Using
+        End Using
 
     End Sub
 

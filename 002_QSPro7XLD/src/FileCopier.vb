@@ -117,20 +117,22 @@ Public Class FileCopier
             Dim filename As String = Path.GetFileName(destFilename)
 
             'Open files for read and write
+            Dim instream As FileStream = Nothing
+            Dim outstream As FileStream = Nothing
             Try
-                Dim instream As New FileStream(srcFilename, FileMode.Open)
-                Dim outstream As New FileStream(destFilename, FileMode.Create)
+                instream = New FileStream(srcFilename, FileMode.Open)
+                outstream = New FileStream(destFilename, FileMode.Create)
 
 
                 'Now read input files x bytes at a time and copy to
                 'the output stream until all of each file has been copied.
                 'XferSize specifies the number of bytes read and written
                 'in each pass of the copy loop.
-                'To keep things simple, we'll ignore the odd bytes
-                'remaining at the end
+                'The last pass copies whatever bytes remain
+                'at the end
                 'NumBytes is the total size of the input file
                 'BytesCopied keeps track of how many bytes are already copied
-                Dim NumBytes As Long = instream.Length - 1
+                Dim NumBytes As Long = instream.Length
                 Dim BytesCopied As Long = 0
 
                 'ten kilobytes
@@ -172,6 +174,14 @@ Public Class FileCopier
                 errstring = "Failed to copy, " + srcFilename + " to " + destFilename
                 errlist.Add(errstring)
                 Continue For
+            Finally
+                If instream IsNot Nothing Then instream.Close()
+                If outstream IsNot Nothing Then
+                    Try
+                        outstream.Close()
+                    Catch
+                    End Try
+                End If
             End Try
 
             ' Checked after the file's streams close. A cancel adds one error entry, ends the run,
