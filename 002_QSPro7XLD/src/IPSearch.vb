@@ -164,6 +164,7 @@ foundQualifyngMac:
         mIPMacList.Clear()
         MACRegExpression.Clear()
         tlist.Clear()
+        ClearIPQueue()
 
         'Using the Qualifying MACS list build the regex expression List
         For Each mac As String In QualifyingMacs
