@@ -214,6 +214,7 @@ Public Class LayoutStyles
                 style = New KeyValuePair(Of String, Object)("Update Minutes", 60)
                 styles.Add(style)
                 style = New KeyValuePair(Of String, Object)("User Defined Main Title", "")
+                styles.Add(style)
             ' The menu board has a header block and a footer block with matching settings. Each
             ' has a Height Percent of 15, so when both are shown they add up to 30 percent.
             Case "Menu Board"
