@@ -237,6 +237,11 @@ Public Class MP500ButtonConfiguration
 
             outputStr &= "video" & (idx + 1).ToString & "="
 
+            If idx >= m_ButtonList.Count Then
+                outputStr &= vbCrLf
+                Continue For
+            End If
+
             ButtonEnabled = m_ButtonList(idx).Enabled
             sourceType = m_ButtonList(idx).SourceType
             sourceValue = m_ButtonList(idx).SourceValue
@@ -272,9 +277,9 @@ Public Class MP500ButtonConfiguration
 
                             outputStr &= "tuner," & Ch & "," & duration
 
-                            ' A duration of "0" comes from "play always"; unless the button is
-                            ' already set to loop, the line below forces mode 1.
-                            If duration = 0 AndAlso playMode <> "loop" Then
+                            ' A duration of "0" comes from "play always"; that or a button set
+                            ' to loop writes mode 1 below.
+                            If duration = "0" OrElse playMode = "loop" Then
                                 outputStr &= vbCrLf
                                 outputStr &= "mode" & (idx + 1).ToString & "=1"
                             End If
