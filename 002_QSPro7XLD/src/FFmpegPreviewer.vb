@@ -73,10 +73,11 @@ Public Class FFmpegPreviewer
                 p.StartInfo.UseShellExecute = False
                 p.StartInfo.RedirectStandardError = True
                 p.Start()
-                output = p.StandardError.ReadToEnd()
+                Dim outputReader As System.Threading.Tasks.Task(Of String) = p.StandardError.ReadToEndAsync()
                 If Not p.WaitForExit(10000) Then
                     p.Kill()
                 End If
+                output = outputReader.Result
             End Using
         End If
         Return output

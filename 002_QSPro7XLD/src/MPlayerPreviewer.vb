@@ -41,6 +41,9 @@ Public Class MPlayerPreviewer
         args &= " -ss " & seek_time
         args &= " -sstep " & step_time
         args &= " -nosound -really-quiet -msglevel all=-1"
+        If String.IsNullOrEmpty(mPlayerPath) Then
+            Return ""
+        End If
         Dim mplayerDir As String = Path.GetDirectoryName(mPlayerPath)
         ' The working directory is MPlayer's folder, so outdir is passed relative to it. Example:
         ' MPlayer in C:\tools\mplayer and OutDir C:\tools\thumbs gives "..\thumbs"; the same
@@ -66,15 +69,15 @@ Public Class MPlayerPreviewer
             ' One Process object is reused, and every call restarts it with new arguments.
             m_mPlayerProcess.StartInfo.Arguments = mPlayerArguments
             m_mPlayerProcess.Start()
-            ' Output is read to the end before waiting, so a full stdout pipe cannot block MPlayer
-            ' while this side waits. ReadToEnd returns only once MPlayer closes stdout, so the
-            ' 10000 ms limit applies after that point.
-            output = m_mPlayerProcess.StandardOutput.ReadToEnd()
+            ' Output is read in the background while waiting, so a full stdout pipe cannot block
+            ' MPlayer while this side waits, and the 10000 ms limit applies from the start.
+            Dim outputReader As System.Threading.Tasks.Task(Of String) = m_mPlayerProcess.StandardOutput.ReadToEndAsync()
             If Not m_mPlayerProcess.WaitForExit(10000) Then
                 If Not m_mPlayerProcess.HasExited Then
                     m_mPlayerProcess.Kill()
                 End If
             End If
+            output = outputReader.Result
 
         End If
 
