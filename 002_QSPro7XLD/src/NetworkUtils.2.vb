@@ -182,6 +182,16 @@ L1:
             buffer = Marshal.AllocCoTaskMem(size)
 
             Dim retVal As Integer = GetIpNetTable(buffer, size, False)
+            ' 122 is ERROR_INSUFFICIENT_BUFFER: the table grew, so size now holds the new byte count.
+            Do While retVal = 122
+                Marshal.FreeCoTaskMem(buffer)
+                buffer = IntPtr.Zero
+                buffer = Marshal.AllocCoTaskMem(size)
+                retVal = GetIpNetTable(buffer, size, False)
+            Loop
+            If retVal <> NO_ERROR Then
+                Return result
+            End If
 
             ' The buffer starts with a 32-bit row count, and the rows follow immediately after it.
             Dim rows As Integer = Marshal.ReadInt32(buffer)
