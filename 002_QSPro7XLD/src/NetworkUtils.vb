@@ -315,6 +315,7 @@ Partial Class NetworkUtils
 
             Dim icmpSocket As NET.Sockets.Socket = New Socket _
             (AddressFamily.InterNetwork, SocketType.Raw, ProtocolType.Icmp)
+            Try
             ' A reply slower than 5000 ms makes ReceiveFrom throw; the Catch below turns that into
             ' -1.
             icmpSocket.ReceiveTimeout = 5000
@@ -402,7 +403,12 @@ Partial Class NetworkUtils
                     Dim ReceiveData(255) As Byte
                     recvbuf = 0
                     Try
-                        recvbuf = icmpSocket.ReceiveFrom(ReceiveData, 256, SocketFlags.None, messageEndPoint)
+                        Dim ihl As Integer = 0
+                        Do
+                            If Environment.TickCount - Start > icmpSocket.ReceiveTimeout Then Return SOCKET_ERROR
+                            recvbuf = icmpSocket.ReceiveFrom(ReceiveData, 256, SocketFlags.None, messageEndPoint)
+                            ihl = (ReceiveData(0) And &HF) * 4
+                        Loop Until recvbuf >= ihl + 8 AndAlso ReceiveData(ihl) = 0 AndAlso BitConverter.ToUInt16(ReceiveData, ihl + 4) = SendPacket.Identifier
                         Dim DataIPH As New IPHeader(ReceiveData, recvbuf)
                         LastIPH = DataIPH
                     Catch ex As Exception
@@ -417,8 +423,10 @@ Partial Class NetworkUtils
                     RecvLoopCount += 1
                 End With
             Loop While RecvLoopCount <= 0
-            icmpSocket.Close()
             Return Pingtime
+            Finally
+                icmpSocket.Close()
+            End Try
         End Function
 
         ''' <summary>
