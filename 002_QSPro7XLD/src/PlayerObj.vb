@@ -98,6 +98,7 @@ Public Class PlayerDataObj
             CodeProject.Dialog.MsgBox.Show(Main, "database error!", "")
             ' RejectChanges undoes every pending change in the whole table, not just this row.
             dm.DataTablePlayerInfo.Table.RejectChanges()
+            Return False
         End If
         Return True
     End Function
