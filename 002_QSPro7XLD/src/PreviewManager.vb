@@ -346,6 +346,11 @@ Public Class PreviewManager
         End If
 
         Dim previewID As String = GenerateUniquePreviewFileName()
+        Try
+            File.Delete(Path.Combine(previewPath, "00000001.jpg"))
+        Catch ex As Exception
+
+        End Try
         '//create the preview
         Try
             If IsMP4File(sourceFileName) AndAlso mFFmpegPath.Length <> 0 Then
@@ -353,7 +358,7 @@ Public Class PreviewManager
                 Dim ff_preview As New FFmpegPreviewer(mFFmpegPath)
                 Dim ff_props As Dictionary(Of FFmpegPreviewer.FileProps, String) = ff_preview.MakePreviews(1, percent, 0, PreviewSource, previewPath)
                 If ff_props(FFmpegPreviewer.FileProps.fp_duration_secs).Length <> 0 Then
-                    LenSeconds = Convert.ToInt32(ff_props(FFmpegPreviewer.FileProps.fp_duration_secs))
+                    LenSeconds = Convert.ToDouble(ff_props(FFmpegPreviewer.FileProps.fp_duration_secs))
                 Else
                     Return NoPreviewID
                 End If
@@ -521,6 +526,7 @@ Public Class PreviewManager
             g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
             g.FillRectangle(Brushes.White, 0, 0, lnNewWidth, lnNewHeight)
             g.DrawImage(loBMP, 0, 0, lnNewWidth, lnNewHeight)
+            g.Dispose()
 
             loBMP.Dispose()
 
@@ -584,6 +590,7 @@ Public Class PreviewManager
         Dim scaledBitmap As New Bitmap(CType((bm_source.Width * resize_factor), Integer), CType((bm_source.Height * resize_factor), Integer))
         Dim scaledGraphics As Graphics = Graphics.FromImage(scaledBitmap)
         scaledGraphics.DrawImage(bm_source, 0, 0, scaledBitmap.Width + 1, scaledBitmap.Height + 1)
+        scaledGraphics.Dispose()
 
         Return scaledBitmap
     End Function
@@ -679,6 +686,7 @@ Public Class PreviewManager
         ' The fill covers the whole bitmap, so margins left by the aspect-keeping draw show
         ' FillColor.
         scaledGraphics.FillRectangle(scaledBrush, 0, 0, width, height)
+        scaledBrush.Dispose()
         Dim draw_width As Integer = Convert.ToInt32(Math.Round(bm_source.Width * resize_width_factor, 0))
         Dim draw_height As Integer = Convert.ToInt32(Math.Round(bm_source.Height * resize_height_factor, 0))
 
@@ -693,6 +701,7 @@ Public Class PreviewManager
             Dim ctr As Integer = CType((scaledBitmap.Height - draw_height) / 2, Integer)
             scaledGraphics.DrawImage(bm_source, 0, ctr, draw_width, draw_height)
         End If
+        scaledGraphics.Dispose()
 
         Return scaledBitmap
     End Function
