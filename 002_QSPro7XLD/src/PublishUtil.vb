@@ -154,9 +154,9 @@ Public Class PublishUtil
                             End Select
                         Next
                     End If
+                Else
+                    errList.Add(String.Format("Playlist file not found: {0}", playlistname))
                 End If
-            Else
-                errList.Add(String.Format("Playlist file not found: {0}", playlistname))
             End If
         Next
 
