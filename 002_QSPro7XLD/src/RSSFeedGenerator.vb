@@ -96,6 +96,8 @@ Public Class RSSFeedGenerator
         Catch ex As Exception
             errmsg = ex.Message
             suc = False
+        Finally
+            If sr IsNot Nothing Then sr.Close()
         End Try
 
         ' ReadXml infers one table per repeated element. Rows of "item" become feed items, and
@@ -107,10 +109,10 @@ Public Class RSSFeedGenerator
                     Dim descIndex As Integer = dt.Columns.IndexOf("description")
                     For Each dw As DataRow In dt.Rows
                         Dim rs As New RSSItem
-                        If titleIndex <> -1 Then
+                        If titleIndex <> -1 AndAlso Not dw.IsNull(titleIndex) Then
                             rs.TitleText = dw(titleIndex)
                         End If
-                        If descIndex <> -1 Then
+                        If descIndex <> -1 AndAlso Not dw.IsNull(descIndex) Then
                             rs.DescriptionText = dw(descIndex)
                         End If
                         rdObj.Items.Add(rs)
@@ -118,7 +120,7 @@ Public Class RSSFeedGenerator
                 Case "channel"
                     If dt.Rows.Count <> 0 Then
                         Dim titleIndex As Integer = dt.Columns.IndexOf("title")
-                        If titleIndex <> -1 Then
+                        If titleIndex <> -1 AndAlso Not dt.Rows(0).IsNull(titleIndex) Then
                             ' Only the first channel row's title is used.
                             rdObj.Channel.Title = dt.Rows(0)(titleIndex)
                         End If
@@ -157,10 +159,10 @@ Public Class RSSFeedGenerator
                     Dim descIndex As Integer = dt.Columns.IndexOf("description")
                     For Each dw As DataRow In dt.Rows
                         Dim rs As New RSSItem
-                        If titleIndex <> -1 Then
+                        If titleIndex <> -1 AndAlso Not dw.IsNull(titleIndex) Then
                             rs.TitleText = dw(titleIndex)
                         End If
-                        If descIndex <> -1 Then
+                        If descIndex <> -1 AndAlso Not dw.IsNull(descIndex) Then
                             rs.DescriptionText = dw(descIndex)
                         End If
                         rdObj.Items.Add(rs)
@@ -168,7 +170,7 @@ Public Class RSSFeedGenerator
                 Case "channel"
                     If dt.Rows.Count <> 0 Then
                         Dim titleIndex As Integer = dt.Columns.IndexOf("title")
-                        If titleIndex <> -1 Then
+                        If titleIndex <> -1 AndAlso Not dt.Rows(0).IsNull(titleIndex) Then
                             rdObj.Channel.Title = dt.Rows(0)(titleIndex)
                         End If
                     End If
