@@ -75,6 +75,7 @@ Public Class Scanner
                 Dim rawPacket As Byte() = (New SNMPCommanderNTW).Make2CPacket("1.3.6.1.4.1.38010.3.1.8.0", reqId)
                 Dim s As New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
                 s.EnableBroadcast = True
+                s.Close()
                 'FO-67880
                 If ipm.IP.ToString = "127.0.0.1" Then
                     Continue For
@@ -91,7 +92,10 @@ Public Class Scanner
             Next
             ' Blocks until every subnet scan has either failed to send or timed out waiting for
             ' answers.
-            WaitAll(resetEvents.ToArray)
+            If resetEvents.Count > 0 Then WaitAll(resetEvents.ToArray)
+            For Each ev As ManualResetEvent In resetEvents
+                ev.Close()
+            Next
             Return playerList.ToArray
         End If
     End Function
@@ -135,6 +139,7 @@ Public Class Scanner
         Dim rawPacket As Byte() = snmp.Make2CPacket("1.3.6.1.4.1.38010.3.1.8.0", reqId)
         Dim s As New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp)
         s.EnableBroadcast = True
+        s.Close()
         Try
             ' Port 161 is the standard SNMP agent port.
             Dim remoteEP As New IPEndPoint(broadcast, 161)
