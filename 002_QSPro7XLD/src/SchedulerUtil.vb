@@ -306,6 +306,8 @@ Public Class SchedulerUtil
                         Dim notSupportedItems As New List(Of String)
                         ' Media processing failure aborts the whole publish immediately.
                         If Not PublishUtil.ProcessMediaItemList(Main.DataManager, PublishResults.MediaItems, VideoFiles, ImageFiles, MusicFiles, notSupportedItems, errList) Then
+                            Util.DeleteDirAndSubDirs(TempDir)
+                            Util.DeleteDirAndSubDirs(tempLayoutDir)
                             Return False
                         End If
                         Dim playlistdir As String = String.Format("{0}\{1}", TempDir, "Playlist")
@@ -322,6 +324,8 @@ Public Class SchedulerUtil
 
                         'Create the tnet files
                         If Not PublishUtil.CreateTNETPlaylistFiles(Main.DataManager, notSupportedItems, playlistdir, errList) Then
+                            Util.DeleteDirAndSubDirs(TempDir)
+                            Util.DeleteDirAndSubDirs(tempLayoutDir)
                             Return False
                         End If
 
