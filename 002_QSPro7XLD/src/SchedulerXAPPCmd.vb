@@ -12,13 +12,14 @@ Public Class SchedulerXAPPCmd
     Public Shared Function SendTCPCommand(ByVal server As String, ByVal message As String, ByRef resultMsg As String, ByRef errmsg As String, Optional ByVal port As Integer = 12888) As Boolean
 
         Dim SendTCPcmd As Boolean = True
+        Dim client As TcpClient = Nothing
 
         Try
             ' Create a TcpClient.
             ' Note, for this client to work you need to have a TcpServer 
             ' connected to the same address as specified by the server, port
             ' combination.
-            Dim client As TcpClient = New TcpClient(server, port)
+            client = New TcpClient(server, port)
 
             ' Read waits at most 5 seconds. A timeout surfaces as an IOException, so it lands in
             ' the general handler as "Unknown Exception".
@@ -64,6 +65,8 @@ Public Class SchedulerXAPPCmd
         Catch e As Exception
             SendTCPcmd = False
             errmsg = "Unknown Exception"
+        Finally
+            If client IsNot Nothing Then client.Close()
         End Try
 
         Return SendTCPcmd
@@ -74,16 +77,17 @@ Public Class SchedulerXAPPCmd
     ''' player answered.
     ''' </summary>
     Public Shared Sub SendOLDTCPCommand(ByVal server As String, ByVal message As String, Optional ByVal port As Integer = 12888)
+        Dim client As TcpClient = Nothing
         Try
             ' Create a TcpClient.
             ' Note, for this client to work you need to have a TcpServer 
             ' connected to the same address as specified by the server, port
             ' combination.
-            Dim client As TcpClient = New TcpClient(server, port)
+            client = New TcpClient(server, port)
 
-            ' This timeout is in milliseconds, so a reply slower than 5 ms ends the read with an
+            ' This timeout is in milliseconds, so a reply slower than 5 seconds ends the read with an
             ' exception.
-            client.ReceiveTimeout = 5
+            client.ReceiveTimeout = 5000
 
             ' Translate the passed message into ASCII and store it as a Byte array.
             Dim data As [Byte]() = System.Text.Encoding.ASCII.GetBytes(message)
@@ -119,6 +123,8 @@ Public Class SchedulerXAPPCmd
             Console.WriteLine("SocketException: {0}", e)
         Catch e As Exception
             Console.WriteLine("Exception: {0}", e)
+        Finally
+            If client IsNot Nothing Then client.Close()
         End Try
 
         ' Blocks until console input arrives, so the caller is held up after every send.
@@ -149,7 +155,9 @@ Public Class SchedulerXAPPCmd
         Dim remoteEP = New System.Net.IPEndPoint(System.Net.IPAddress.Parse(playerIP), port)
         Dim udpClient As System.Net.Sockets.UdpClient = New System.Net.Sockets.UdpClient()
         Dim send_buffer() As Byte = System.Text.Encoding.ASCII.GetBytes(message)
+        Dim foundTag As Boolean = False
 
+        Try
         ' Sending binds the socket to a local port, and the player's reply arrives on that same
         ' socket.
         udpClient.Send(send_buffer, send_buffer.Length, remoteEP)
@@ -159,13 +167,11 @@ Public Class SchedulerXAPPCmd
 
         ' Receive Data from Player
         Dim RemoteIpEndPoint As New System.Net.IPEndPoint(System.Net.IPAddress.Any, 0)
-        Dim foundTag As Boolean = False
 
 
         'Wait for a heartbeat record to show up
-        Try
-            ' foundTag is never set, so the loop ends only when Receive throws, typically on the
-            ' timeout. retData then holds the last datagram received.
+            ' The loop ends after the first datagram, or when Receive throws, typically on the
+            ' timeout.
             While Not foundTag
 
                 Dim rcvBuffer As [Byte]()
@@ -179,16 +185,19 @@ Public Class SchedulerXAPPCmd
                 ' Receive overwrites RemoteIpEndPoint with the sender's address, and any sender is
                 ' accepted.
                 Console.WriteLine("Received udp data from {0} :" & vbLf & " {1}" & vbLf, RemoteIpEndPoint.ToString(), retData)
+                foundTag = True
 
             End While
 
         Catch ex As Exception
-
+            ErrorMsg = ex.Message
         Finally
             'Close the connection
             udpClient.Close()
 
         End Try
+
+        Return foundTag
 
 
     End Function
