@@ -110,6 +110,10 @@ Partial Public Class TNETLoader
                     End If
                 End If
             End If
+        Else
+            RaiseTLErrorEvent(o, "ERROR: " & errmsg, dbMsg)
+            RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Update player manager complete", New CompleteStatus(1, False))
+            Return
         End If
 
         'get current manager version
@@ -171,7 +175,7 @@ Partial Public Class TNETLoader
             RaiseTLErrorEvent(o, "ERROR: invalid update url", dbMsg)
             RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Update player manager complete", New CompleteStatus(1, False))
             Return
-        ElseIf mgr_url.StartsWith("http://") Then
+        ElseIf mgr_url.StartsWith("http://") OrElse mgr_url.StartsWith("https://") Then
             manager_url = mgr_url
         Else
             Dim ndx As Integer = sUpdateFileAddress.LastIndexOf("/")
@@ -216,10 +220,17 @@ Partial Public Class TNETLoader
             stream = wc.OpenRead(url)
             reader = New IO.StreamReader(stream)
         Catch ex As Exception
+            errmsg = ex.Message
+            wc.Dispose()
             Return Nothing
         End Try
 
-        htmlSource = reader.ReadToEnd
+        Try
+            htmlSource = reader.ReadToEnd
+        Finally
+            reader.Dispose()
+            wc.Dispose()
+        End Try
         reader.Close()
 
         Return htmlSource
@@ -343,6 +354,10 @@ Partial Public Class TNETLoader
                     End If
                 End If
             End If
+        Else
+            RaiseTLErrorEvent(o, "ERROR: " & errmsg, dbMsg)
+            RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Update player firmware complete", New CompleteStatus(1, False))
+            Return
         End If
 
         'get current firmware version
@@ -467,6 +482,10 @@ Partial Public Class TNETLoader
                             firmware_download_status = "Unknown error: FW upgrade likely not required"
                             bFirmwareDownloadOK = False
                             bOperationComplete = True
+
+                        Case 1 To 100
+                            sStatus = "firmware downloading ..."
+                            nMaxLoop = 3
 
                         Case 245
                             firmware_download_status = "Firmware failed error: " & nStatus
