@@ -99,6 +99,7 @@ Partial Public Class TNETLoader
                 localFileList.Clear()
                 webFileList.Clear()
                 loadFileList.Clear()
+                configFileList.Clear()
             End If
 
             If sPlayer.PlayerName.Length <> 0 Then
@@ -447,7 +448,7 @@ Partial Public Class TNETLoader
                     End If
 
                     ' This selects the player's active medium using the same numbering as the
-                    ' media lists: 3 for HDD, 2 for SD. If it fails, the whole run ends here.
+                    ' media lists: 3 for HDD, 2 for SD. If it fails, this player is skipped.
                     If bHasHDD Then
                         resultSNMP = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.activeMedia.0"), _
                                                             sPlayer.IPAddress, 161, "public", CStr(3), CType(3, PlayerMP7XX.ISNMPCommander.Type))
@@ -457,8 +458,8 @@ Partial Public Class TNETLoader
                     End If
 
                     If resultSNMP.snmpError Then
-                        RaiseTLEvent(TLEventType.ETError, sPlayer, "Failed to set active media, " & resultSNMP.resultMessage, Nothing)
-                        Return
+                        RaiseTLErrorEvent(sPlayer, "ERROR: Failed to set active media, " & resultSNMP.resultMessage, errorList)
+                        Continue For
                     End If
 
                     ' The server is started after the redirector holds the local files, and before

@@ -45,6 +45,7 @@ Partial Public Class TNETLoader
 
             If result.snmpError = True Then
                 RaiseTLEvent(TLEventType.ETError, p, "Failed to set active media, " + result.resultMessage, Nothing)
+                RaiseTLEvent(TLEventType.ETOperationComplete, Nothing, "Completed delete files" + vbNewLine, New CompleteStatus(1, False))
                 Return
             End If
 
