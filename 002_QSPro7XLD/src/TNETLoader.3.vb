@@ -188,7 +188,7 @@ done:
                     StopHttpServer()
                 Else
                     StopHttpServer()
-                    RaiseTLEvent(TLEventType.ETOperationComplete, , "Failed to load system files!", New CompleteStatus(NumError, False))
+                    RaiseTLEvent(TLEventType.ETOperationComplete, , "Failed to load system files!", New CompleteStatus(1, False))
                 End If
             Else
                 RaiseTLEvent(TLEventType.ETOperationComplete, , "Format operation completed successfully", New CompleteStatus(0, False))
@@ -419,8 +419,8 @@ doneCheck:
                             ' reporting these codes is never timed out here.
                             ncnt = 6
                         Case 1
-                            ' Only 1 and 242 to 244 make the function return True; every other
-                            ' final status returns False.
+                            ' Only 1, 240 and 242 to 244 make the function return True; every
+                            ' other final status returns False.
                             bok = True
                             bResponse = True
                         Case 2
@@ -441,6 +441,7 @@ doneCheck:
                         Case 240
                             RaiseTLEvent(TLEventType.ETMessage, p, "Firmware/software successful")
                             bResponse = True
+                            bok = True
                         Case 241
                             ncnt = 6
                         Case 242
@@ -489,17 +490,24 @@ doneCheck:
         Dim objGraphics As Graphics = Graphics.FromImage(objBitmap)
         Dim intWidth As Integer = CInt(objGraphics.MeasureString(sImageText, objFont).Width)
         Dim intHeight As Integer = CInt(objGraphics.MeasureString(sImageText, objFont).Height)
+        objGraphics.Dispose()
+        Dim objTempBitmap As Bitmap = objBitmap
         ' Resizing the 1x1 bitmap gives a fixed 800x600 image. Text is drawn from the top-left
         ' corner, and anything past the edges is cut off.
         objBitmap = New Bitmap(objBitmap, 800, 600)
+        objTempBitmap.Dispose()
         objGraphics = Graphics.FromImage(objBitmap)
 
         objGraphics.Clear(Color.Black)
 
         objGraphics.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
         objGraphics.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
-        objGraphics.DrawString(sImageText, objFont, New SolidBrush(Color.White), 0, 0)
+        Dim objBrush As New SolidBrush(Color.White)
+        objGraphics.DrawString(sImageText, objFont, objBrush, 0, 0)
         objGraphics.Flush()
+        objBrush.Dispose()
+        objGraphics.Dispose()
+        objFont.Dispose()
         Return objBitmap
     End Function
 
