@@ -204,6 +204,7 @@ Partial Public Class TNETLoader
         Directory.Delete(d, True)
       Next
     Catch e As Exception
+      b = False
     Finally
     End Try
     Return b
@@ -489,9 +490,10 @@ Partial Public Class TNETLoader
       'set activeLayer
       r = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".player.activeLayer.0"), p.IPAddress, 161, "public", "0", ISNMPCommander.Type.t_int)
       If r.snmpError Then 'Error setting activeLayer
-        ' Failures from here on go through RaiseTLErrorEvent. The player is added to neither
-        ' failedList nor successList.
+        ' Failures from here on go through RaiseTLErrorEvent. The player is added to
+        ' failedList.
         RaiseTLErrorEvent(p, "ERROR: Failed to set activeLayer to 0", failedStepsInfo)
+        failedList.Add(p)
         Continue For
       End If
       Thread.Sleep(1000)
@@ -499,6 +501,7 @@ Partial Public Class TNETLoader
       r = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".player.playLayer.0"), p.IPAddress, 161, "public", playLayer, ISNMPCommander.Type.t_string)
       If r.snmpError Then
         RaiseTLErrorEvent(p, "ERROR: Failed to set playLayer", failedStepsInfo)
+        failedList.Add(p)
         Continue For
       End If
       successList.Add(p)
