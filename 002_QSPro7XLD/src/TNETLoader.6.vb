@@ -170,6 +170,9 @@ Partial Public Class TNETLoader
                                       serverIP) Then
                 RaiseTLErrorEvent(obj.player, "ERROR: Failed to detect FTP server IP", _
                                   errorList)
+                RaiseTLEvent(TLEventType.ETOperationComplete, p, "ERROR: Failed to detect FTP server IP" _
+                             & vbNewLine, New CompleteStatus(1, True))
+                Exit Sub
             End If
         Else
             'take server end point passed
