@@ -252,6 +252,7 @@ Partial Public Class TNETLoader
                                                 sfiX = New SmartFileItem(vle, freeHDDSpace(fchk))
                                             Catch ex As Exception
                                                 Debug.Print(ex.ToString)
+                                                fchk += 1
                                                 Continue For
                                             End Try
                                             sfiX.Tag = mediaTypesIndex(thisMediatype)
@@ -430,7 +431,7 @@ Partial Public Class TNETLoader
     Private Sub ParseSchedulerName(ByVal plNameField As String, ByRef sched As String, ByRef pl As String, ByRef layout As String)
         'value should be *schedname*playlist*layout
         Dim seps() As Char = {"*"c}
-        Dim flds() As String = plNameField.Split(seps, StringSplitOptions.RemoveEmptyEntries)
+        Dim flds() As String = plNameField.Split(seps, StringSplitOptions.None)
 
         If flds.Count <> 4 Then
             sched = ""
