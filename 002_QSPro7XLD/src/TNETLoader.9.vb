@@ -407,8 +407,8 @@ Partial Public Class TNETLoader
                         snmp = Commander.SNMP.SNMPSet(String.Format("{0}{1}", AppConfiguration.OIDPrefix, ".media.activeMedia.0"), player.IPAddress, 161, "public", CStr(2), PlayerMP7XX.ISNMPCommander.Type.SMI_INTEGER)
                     End If
                     If snmp.snmpError = True Then
-                        RaiseTLEvent(TNETLoader.TLEventType.ETError, player, "Failed to set active media, " + snmp.resultMessage, Nothing)
-                        Exit Sub
+                        RaiseTLErrorEvent(player, "ERROR: Failed to set active media, " + snmp.resultMessage, errorList)
+                        Continue For
                     End If
 
                     'start web redirector for win files
