@@ -144,7 +144,7 @@ Partial Public Class TNETLoader
     Private Sub ParseCurrentItemString(ByVal status_string As String, ByRef cid1 As CurrentItemData, ByRef cid2 As CurrentItemData)
 
         ' Only leading and trailing quotes, spaces, CR and LF are stripped, so the quote between
-        ' the two items stays in the string and ends up in fields 4 and 5.
+        ' the two items stays in the string and is trimmed from fields 4 and 5 after the split.
         Dim a_tocheck() As Char = {Chr(&H22), Chr(&H20), Chr(&HD), Chr(&HA)}
         Dim mystring As String = status_string.Trim(a_tocheck)
 
@@ -156,6 +156,8 @@ Partial Public Class TNETLoader
         ' Exactly ten fields, five per item, are needed. Any other count, for example an item name
         ' holding a comma, leaves both items marked not valid.
         If AStr.Length = 10 Then
+            AStr(4) = AStr(4).Trim(a_tocheck)
+            AStr(5) = AStr(5).Trim(a_tocheck)
 
             cid1.Valid = True
             cid1.PlaylistFileName = AStr(0)
