@@ -205,10 +205,10 @@ Public Class UCPlayerMain
         If curPl.Length <> 0 Then
             If cboxPlaylist.Items.Contains(curPl) Then
                 cboxPlaylist.SelectedItem = curPl
-            ElseIf Main.DataManager.DataTablePlaylistInfo.Table.Rows.Count > 1 Then
+            ElseIf Main.DataManager.DataTablePlaylistInfo.Table.Rows.Count > 0 Then
                 cboxPlaylist.SelectedIndex = 1
             End If
-        ElseIf Main.DataManager.DataTablePlaylistInfo.Table.Rows.Count > 1 Then
+        ElseIf Main.DataManager.DataTablePlaylistInfo.Table.Rows.Count > 0 Then
             'selectedIndex := 1 selects the first entry, make sure there is an entry before selecting
             cboxPlaylist.SelectedIndex = 1
         End If
