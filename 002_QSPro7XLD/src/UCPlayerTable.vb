@@ -107,6 +107,9 @@ Public Class UCPlayerTable
         End Get
         Set(ByVal value As Boolean)
             _SinglePlayerDelete = value
+            If value AndAlso Not IsNothing(myContextMenu) Then
+                myContextMenu.Items("DeletePlayersToolStripMenuItem").Text = "Delete Player"
+            End If
         End Set
     End Property
 
@@ -226,8 +229,8 @@ Public Class UCPlayerTable
     End Function
 
     ''' <summary>
-    ''' Group header rows are skipped. A player selected under two groups is returned once per
-    ''' selected row, in SelectedRows order.
+    ''' Group header rows are skipped. A player selected under two groups is returned once, in
+    ''' SelectedRows order.
     ''' </summary>
     Public Function GetSelectedPlayers() As List(Of PlayerObj)
         Dim playerIDList As New List(Of String)
@@ -246,6 +249,7 @@ Public Class UCPlayerTable
                         'player exists
                         If Not playerIDList.Contains(existingP_id) Then
                             pObjList.Add(p)
+                            playerIDList.Add(existingP_id)
                         Else
                             playerIDList.Add(existingP_id)
                         End If
@@ -264,6 +268,7 @@ Public Class UCPlayerTable
                             ' to the data store here.
                             Dim tempP As New PlayerObj(newP_IP, newPid, False, String.Empty)
                             pObjList.Add(tempP)
+                            playerIDList.Add(existingP_id)
                         Else
                             playerIDList.Add(existingP_id)
                         End If
@@ -796,6 +801,7 @@ Public Class UCPlayerTable
 
             End If
         Next
+        font.Dispose()
 
     End Sub
 
@@ -849,6 +855,7 @@ Public Class UCPlayerTable
 
                 e.Graphics.FillRectangle(GROUP_BACK_BRUSH, e.CellBounds)
                 e.Graphics.DrawString(ExpansionText, font, GROUP_FORE_BRUSH, 2 + e.CellBounds.X, CType(yLocation, Single))
+                font.Dispose()
             Else
                 e.Graphics.FillRectangle(Brushes.Gray, e.CellBounds)
 
@@ -1466,8 +1473,10 @@ Public Class UCPlayerTable
     End Sub
 
     Private myTimer As Threading.Timer
+    Private ReadOnly myTimerLock As New Object
 
     Private Sub ResetTimer()
+        SyncLock myTimerLock
         If IsNothing(myTimer) Then
             Dim t As New Threading.TimerCallback(AddressOf TimerProc)
             ' A period of 0 makes this a one-shot timer. The state argument is Nothing at this
@@ -1478,6 +1487,7 @@ Public Class UCPlayerTable
             myTimer.Change(300, 0)
 
         End If
+        End SyncLock
 
     End Sub
 
@@ -1486,8 +1496,10 @@ Public Class UCPlayerTable
     ''' instead of changing a finished one.
     ''' </summary>
     Private Sub TimerProc(ByVal [state] As Object)
-        myTimer.Dispose()
-        myTimer = Nothing
+        SyncLock myTimerLock
+            If Not IsNothing(myTimer) Then myTimer.Dispose()
+            myTimer = Nothing
+        End SyncLock
 
         'apply the filter here
         LocalApplyFilter(myMatchString)
