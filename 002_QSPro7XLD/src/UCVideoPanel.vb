@@ -113,6 +113,7 @@ Public Class UCVideoPanel
         ' The main form is disabled while the modeless progress dialog runs, so the user cannot
         ' act on the tables mid-batch.
         Main.Enabled = False
+        Try
 
 
         DialogSimpleProgress.Show(Main)
@@ -131,12 +132,14 @@ Public Class UCVideoPanel
             DialogSimpleProgress.ProgressBar1.Increment(1)
             AddMediaItem(fname)
         Next
+        Finally
         DialogSimpleProgress.Close()
 
         ' Main is activated before being re-enabled, so focus returns to it rather than to
         ' whichever window was behind the closed progress dialog.
         Main.Activate()
         Main.Enabled = True
+        End Try
 
         If (0 <> dlg.FileNames.Count) Then
             ' All files from one multiselect come from the same folder, so the first file's
@@ -190,6 +193,7 @@ Public Class UCVideoPanel
         Me.Refresh()
 
         Main.Enabled = False
+        Try
 
 
         DialogSimpleProgress.Show(Main)
@@ -203,10 +207,12 @@ Public Class UCVideoPanel
             DialogSimpleProgress.ProgressBar1.Increment(1)
             AddImageItem(fname)
         Next
+        Finally
         DialogSimpleProgress.Close()
 
         Main.Activate()
         Main.Enabled = True
+        End Try
 
         If (0 <> dlg.FileNames.Count) Then
             Dim current_path As String = System.IO.Path.GetDirectoryName(dlg.FileNames.ElementAt(0))
@@ -300,7 +306,7 @@ Public Class UCVideoPanel
             Dim filesize As Long = GetFileSize(filepath)
             r.Item(5) = filesize 'DTMedia.size 'file size
             r.Item(9) = Utilities.FormatBigNumber(filesize) 'DTMedia.size_display 'file size display
-            Dim old_preview_path As String = r.Item(11)
+            Dim old_preview_path As String = If(IsDBNull(r.Item(11)), Nothing, CStr(r.Item(11)))
             r.Item(11) = preview_path 'DTMedia.preview_path 'preview path
             r.Item(12) = numbuffers 'DTMedia.num_buffers 
             Dim strErrorMsg As String = ""
@@ -313,7 +319,9 @@ Public Class UCVideoPanel
             Else
                 ' The old preview is removed only after the save succeeded, so a failed save
                 ' leaves the restored row pointing at a preview that still exists.
-                pmgr.DeletePreview(old_preview_path)
+                If (Not IsNothing(old_preview_path)) Then
+                    pmgr.DeletePreview(old_preview_path)
+                End If
             End If
 
         End If
@@ -526,7 +534,7 @@ Public Class UCVideoPanel
             r.Item(9) = Utilities.FormatBigNumber(filesize) 'DTMedia.size_display 'file size display
             ' The old preview path is read before column 11 is replaced, so the old preview can be
             ' deleted once the save succeeds.
-            Dim old_preview_path As String = r.Item(11)
+            Dim old_preview_path As String = If(IsDBNull(r.Item(11)), Nothing, CStr(r.Item(11)))
             r.Item(11) = preview_path 'DTMedia.preview_path 'preview path
             Dim strErrorMsg As String = ""
             ' A failed save rolls back this row and triggers deletion of the new preview below.
@@ -534,7 +542,7 @@ Public Class UCVideoPanel
                 CodeProject.Dialog.MsgBox.Show(Me, "database error! " + strErrorMsg, "")
                 datatable.Table.RejectChanges()
                 bRollbackPreview = True
-            Else
+            ElseIf (Not IsNothing(old_preview_path)) Then
                 pmgr.DeletePreview(old_preview_path)
             End If
 
@@ -558,6 +566,7 @@ Public Class UCVideoPanel
             Return
         End If
 
+        Try
         DialogSimpleProgress.Show(owner)
 
         DialogSimpleProgress.ProgressBar1.Value = 0
@@ -568,7 +577,9 @@ Public Class UCVideoPanel
             DialogSimpleProgress.ProgressBar1.Increment(1)
             ExternalAddImageItem(owner, fname)
         Next
+        Finally
         DialogSimpleProgress.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -640,14 +651,14 @@ Public Class UCVideoPanel
             Dim filesize As Long = GetFileSize(filepath)
             r.Item(5) = filesize 'DTMedia.size 'file size
             r.Item(9) = Utilities.FormatBigNumber(filesize) 'DTMedia.size_display 'file size display
-            Dim old_preview_path As String = r.Item(11)
+            Dim old_preview_path As String = If(IsDBNull(r.Item(11)), Nothing, CStr(r.Item(11)))
             r.Item(11) = preview_path 'DTMedia.preview_path 'preview path
             Dim strErrorMsg As String = ""
             If (False = datatable.ApplyChangesToDB(strErrorMsg)) Then
                 CodeProject.Dialog.MsgBox.Show(owner, "database error! " + strErrorMsg, "")
                 datatable.Table.RejectChanges()
                 bRollbackPreview = True
-            Else
+            ElseIf (Not IsNothing(old_preview_path)) Then
                 pmgr.DeletePreview(old_preview_path)
             End If
 
@@ -701,6 +712,7 @@ Public Class UCVideoPanel
         Me.Refresh()
 
         Main.Enabled = False
+        Try
 
 
         DialogSimpleProgress.Show(Main)
@@ -713,10 +725,12 @@ Public Class UCVideoPanel
             DialogSimpleProgress.ProgressBar1.Increment(1)
             AddMusicItem(fname)
         Next
+        Finally
         DialogSimpleProgress.Close()
 
         Main.Activate()
         Main.Enabled = True
+        End Try
 
         If (0 <> dlg.FileNames.Count) Then
             Dim current_path As String = System.IO.Path.GetDirectoryName(dlg.FileNames.ElementAt(0))
@@ -795,7 +809,7 @@ Public Class UCVideoPanel
             Dim filesize As Long = GetFileSize(filepath)
             r.Item(5) = filesize 'DTMedia.size 'file size
             r.Item(9) = Utilities.FormatBigNumber(filesize) 'DTMedia.size_display 'file size display
-            Dim old_preview_path As String = r.Item(11)
+            Dim old_preview_path As String = If(IsDBNull(r.Item(11)), Nothing, CStr(r.Item(11)))
             r.Item(11) = "" 'DTMedia.preview_path 'preview path
             r.Item(12) = duration 'DTMedia.num_buffers 
             Dim strErrorMsg As String = ""
