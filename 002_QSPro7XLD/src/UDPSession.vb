@@ -34,6 +34,7 @@ Public Class UDPSession
         If timeout <> 0 Then
             UdpTimer.Interval = timeout
             bUseTimer = True
+            RemoveHandler UdpTimer.Elapsed, AddressOf UdpTimeout
             AddHandler UdpTimer.Elapsed, AddressOf UdpTimeout
         Else
             bUseTimer = False
@@ -44,6 +45,7 @@ Public Class UDPSession
         ' port.
         myUdpClient = New UdpClient(0)
         tReceiver = New Thread(AddressOf ReceiverThread)
+        tReceiver.IsBackground = True
         tReceiver.Start()
 
     End Sub
