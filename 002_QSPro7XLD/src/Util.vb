@@ -323,6 +323,11 @@ Public Class Util
         Else
             If deleteExistingFiles Then
                 DeleteDirAndSubDirs(sPath)
+                Try
+                    System.IO.Directory.CreateDirectory(sPath)
+                Catch ex As Exception
+                    rtn = False
+                End Try
             End If
         End If
         If rtn Then
@@ -350,6 +355,7 @@ Public Class Util
         gr_dest.DrawImage(bm_source, 0, 0, _
             bm_dest.Width + 1, _
             bm_dest.Height + 1)
+        gr_dest.Dispose()
         Return bm_dest
     End Function
 
