@@ -287,11 +287,12 @@ Public Class XmSendFile
 		Dim client As TcpClient = Nothing
 		Dim ns As NetworkStream=Nothing
 		Dim SendTCPResult As Boolean = True
-		' Only absolute paths or URIs resolve. A relative name gives an empty string and is
-		' rejected before connecting.
+		' A relative name is resolved against the current directory, as when its size was
+		' read. An empty result is rejected before connecting.
 		Dim localFname As String = ConvertToLocalPath(fname)
 		Dim strippedFileName As String = Path.GetFileName(localFname)
 		Dim upload_canceled As Boolean = false
+		Dim inStream As FileStream = Nothing
 		if (localFname = String.Empty) Then
 			errorMessage=string.Format("file not accessible {0}",fname)
 			return false
@@ -299,7 +300,7 @@ Public Class XmSendFile
 		Try
 			client = New TcpClient(IPA, PortN)
 			ns = client.GetStream()
-			Dim inStream As New FileStream(localFname, FileMode.Open, FileAccess.Read)
+			inStream = New FileStream(localFname, FileMode.Open, FileAccess.Read)
 			' Example: 20000 bytes gives 3 packets of 8192, 8192 and 3616. An empty file gives
 			' 0 packets, so nothing is written.
 			Dim TotNumOfPackets As Integer = Convert.ToInt32(Math.Ceiling(Convert.ToDouble(inStream.Length) / Convert.ToDouble(DefaultBufferSize)))
@@ -317,7 +318,7 @@ Public Class XmSendFile
 				ns.Write(PacketVoid, 0, PacketVoid.Length)
 				Dim currentFileProgress As Double = Convert.ToDouble(inStream.Length - RemainingBytes)/Convert.ToDouble(inStream.Length) * 100
 				Dim OverallProgress As Double = Convert.ToDouble(inStream.Length - RemainingBytes + OverallCurrentSize)/Convert.ToDouble(OverallTotSize) * 100
-				' Cancelling stops mid-file, but the reply below is still read before
+				' Cancelling stops mid-file, and the reply below is then not awaited before
 				' returning False.
 				If Not UpdateProgress(UpdateProgessCallback, strippedFileName, currentFileProgress, OverallProgress, ProgressCode.InProgress) Then
 					upload_canceled = true
@@ -328,10 +329,12 @@ Public Class XmSendFile
 			'Receive Result from Server
 			Dim resultByte(1024) As Byte
 			Dim lenght As Integer
+			If Not upload_canceled Then
 			Do
 				lenght = ns.Read(resultByte, 0, resultByte.Length)
 				Console.WriteLine(string.Format("Transfer result: {0}", Encoding.ASCII.GetString(resultByte, 0, lenght)))
 			Loop While ns.DataAvailable
+			End If
 			if(upload_canceled) Then
 				SendTCPResult=false
 				errorMessage= string.Format("upload canceled while sending file {0}", strippedFileName)
@@ -342,6 +345,7 @@ Public Class XmSendFile
 			errorMessage=string.Format("error sending file {0} : {1}", fname, ex.Message)
 			Console.WriteLine(ex.Message)
 		Finally
+			If Not IsNothing(inStream) Then inStream.Close
 			If Not IsNothing(ns) Then ns.Close
 			If Not IsNothing(client) Then client.Close
 		End Try
@@ -410,11 +414,11 @@ Public Class XmSendFile
 	End Sub
 	
 	''' <summary>
-	''' Example: "C:\media\a.mp4" returns "C:\media\a.mp4", while "a.mp4" returns an empty
-	''' string.
+	''' Example: "C:\media\a.mp4" returns "C:\media\a.mp4", while "a.mp4" is resolved against
+	''' the current directory.
 	''' </summary>
 	Private Shared Function ConvertToLocalPath(ByVal filePath As String) As String
-		Dim uri As Uri = New Uri(filePath, UriKind.RelativeOrAbsolute)
-		If uri.IsAbsoluteUri Then Return uri.LocalPath Else Return String.Empty
+		If filePath.StartsWith(Uri.UriSchemeFile & ":", StringComparison.OrdinalIgnoreCase) Then Return New Uri(filePath).LocalPath
+		Return Path.GetFullPath(filePath)
 	End Function
 End Class
