@@ -22,6 +22,7 @@ Public Class ucExtendedMediaItem
         AddHandler PictureBox1.MouseDown, AddressOf ucExtendedMediaItem_MouseDown
         AddHandler lblFileName.MouseDown, AddressOf ucExtendedMediaItem_MouseDown
         AddHandler lblSize.MouseDown, AddressOf ucExtendedMediaItem_MouseDown
+        AddHandler lblOptional.MouseDown, AddressOf ucExtendedMediaItem_MouseDown
     End Sub
     Public Property Selected() As Boolean
         Get
