@@ -546,6 +546,7 @@ Public Class ucExtendedMediaList
                     ' swap the seq
                     FlowLayoutPanel1.Controls.SetChildIndex(mi_start, c) ' set up with index position of DN
                     FlowLayoutPanel1.Controls.SetChildIndex(mi_compare, v) ' set DN with index position of UP 
+                    mi_start = mi_compare
                 End If
             Next
         Next
@@ -562,6 +563,7 @@ Public Class ucExtendedMediaList
                     ' swap the seq
                     FlowLayoutPanel1.Controls.SetChildIndex(mi_start, c) ' set up with index position of DN
                     FlowLayoutPanel1.Controls.SetChildIndex(mi_compare, v) ' set DN with index position of UP 
+                    mi_start = mi_compare
                 End If
             Next
         Next
@@ -580,6 +582,7 @@ Public Class ucExtendedMediaList
                     ' swap the seq
                     FlowLayoutPanel1.Controls.SetChildIndex(mi_start, c) ' set up with index position of DN
                     FlowLayoutPanel1.Controls.SetChildIndex(mi_compare, v) ' set DN with index position of UP 
+                    mi_start = mi_compare
                 End If
             Next
         Next
