@@ -27,6 +27,7 @@ Public Class ucMediaItem
         AddHandler PictureBox1.MouseDown, AddressOf ucMediaItem_MouseDown
         AddHandler lblFileName.MouseDown, AddressOf ucMediaItem_MouseDown
         AddHandler lblSize.MouseDown, AddressOf ucMediaItem_MouseDown
+        AddHandler lblOptional.MouseDown, AddressOf ucMediaItem_MouseDown
     End Sub
     Public Property Selected() As Boolean
         Get
