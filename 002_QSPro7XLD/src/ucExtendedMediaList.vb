@@ -68,6 +68,7 @@ Public Class ucExtendedMediaList
         End Get
         Set(ByVal value As Boolean)
             bAllowDropToSelf = value
+            FlowLayoutPanel1.AllowDrop = value OrElse bAllowDrop
         End Set
     End Property
 
@@ -80,9 +81,9 @@ Public Class ucExtendedMediaList
         End Get
         Set(ByVal value As Boolean)
             bAllowDrop = value
-            ' The panel raises drag events only when its own AllowDrop is True, and only this
-            ' setter sets it, so AllowDropFromSelf has no effect unless this is also True.
-            FlowLayoutPanel1.AllowDrop = value
+            ' The panel raises drag events only when its own AllowDrop is True, so it is set while
+            ' this switch or AllowDropFromSelf is on.
+            FlowLayoutPanel1.AllowDrop = value OrElse bAllowDropToSelf
         End Set
     End Property
 

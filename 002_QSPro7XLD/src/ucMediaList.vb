@@ -49,6 +49,7 @@ Public Class ucMediaList
         End Get
         Set(ByVal value As Boolean)
             bAllowDropToSelf = value
+            FlowLayoutPanel1.AllowDrop = value OrElse bAllowDrop
         End Set
     End Property
     <System.ComponentModel.Browsable(True)> _
@@ -60,9 +61,9 @@ Public Class ucMediaList
         End Get
         Set(ByVal value As Boolean)
             bAllowDrop = value
-            ' Panel drag events fire only while AllowDrop is set, so this switch gates every drop
-            ' into this list.
-            FlowLayoutPanel1.AllowDrop = value
+            ' Panel drag events fire only while AllowDrop is set, so the panel accepts drops while
+            ' this switch or AllowDropFromSelf is on.
+            FlowLayoutPanel1.AllowDrop = value OrElse bAllowDropToSelf
         End Set
     End Property
 
