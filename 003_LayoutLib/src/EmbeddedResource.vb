@@ -55,11 +55,11 @@ Public Class EmbeddedResource
                     Return bm
                 Catch ex As Exception
                     ErrInfo = ex.Message
-                    Return New Bitmap(0, 0)
+                    Return New Bitmap(1, 1)
                 End Try
             End If
         Next
-        Return New Bitmap(0, 0)
+        Return New Bitmap(1, 1)
     End Function
     Public Shared Function GetStream(ByVal ResourceName As String, Optional ByRef ErrInfo As String = "") As System.IO.UnmanagedMemoryStream
         Dim assembly = System.Reflection.Assembly.GetExecutingAssembly()
