@@ -3,9 +3,9 @@ Imports System.IO
 Imports System.Security.Cryptography
 
 Public Class FileUtils
-    Public Shared Function StringToFile(ByVal strData As String, ByVal FullPath As String, Optional ErrInfo As String = "") As Boolean
+    Public Shared Function StringToFile(ByVal strData As String, ByVal FullPath As String, Optional ByRef ErrInfo As String = "") As Boolean
         Dim bAns As Boolean = False
-        Dim objReader As StreamWriter
+        Dim objReader As StreamWriter = Nothing
         Try
             ' An existing file at FullPath is overwritten.
             objReader = New StreamWriter(FullPath)
@@ -14,12 +14,14 @@ Public Class FileUtils
             bAns = True
         Catch ex As Exception
             ErrInfo = ex.Message
+        Finally
+            If objReader IsNot Nothing Then objReader.Close()
         End Try
         Return bAns
     End Function
     Public Shared Function FileToString(ByVal FullPath As String, Optional ByRef ErrInfo As String = "") As String
         Dim strData As String = ""
-        Dim objReader As StreamReader
+        Dim objReader As StreamReader = Nothing
         Try
             objReader = New StreamReader(FullPath)
             strData = objReader.ReadToEnd
@@ -28,6 +30,8 @@ Public Class FileUtils
         Catch ex As Exception
             ErrInfo = ex.Message
             Return ""
+        Finally
+            If objReader IsNot Nothing Then objReader.Close()
         End Try
     End Function
     ''' <summary>
