@@ -14,8 +14,14 @@ Public Class LCAAlertBox
     End Sub
 
     Public Overrides Function CreateOnClickCode() As String
-        ' Message goes between single quotes unchanged; a null Message formats as empty,
-        ' giving alert('').
-        Return [String].Format("  alert('{0}');", Message)
+        ' Message goes between single quotes with backslashes, quotes and line breaks escaped;
+        ' a null Message formats as empty, giving alert('').
+        Return [String].Format("  alert('{0}');", EscapeForScript(Message))
+    End Function
+
+    Private Shared Function EscapeForScript(ByVal text As String) As String
+        If text Is Nothing Then Return ""
+        Return text.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") _
+            .Replace(ChrW(&H2028), "\u2028").Replace(ChrW(&H2029), "\u2029")
     End Function
 End Class
