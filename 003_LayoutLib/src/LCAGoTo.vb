@@ -13,8 +13,8 @@ Public Class LCAGoTo
     End Sub
 
     Public Overrides Function CreateOnClickCode() As String
-        ' Url goes between single quotes unchanged; a null Url formats as empty, giving
-        ' location.href=''.
-        Return [String].Format("  location.href='{0}';", Url)
+        ' Url goes between single quotes with its backslashes and apostrophes escaped; a null Url
+        ' formats as empty, giving location.href=''.
+        Return [String].Format("  location.href='{0}';", If(Url, "").Replace("\", "\\").Replace("'", "\'"))
     End Function
 End Class
