@@ -269,7 +269,7 @@ Public Class LZButton
         End If
         ' Opacity is written only below 1.0. A value of 1.0 or more emits nothing.
         If Me.Opacity < 1.0 Then
-            outputCode.AppendLine(String.Format(" opacity: {0};", Me.Opacity))
+            outputCode.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Me.Opacity))
         End If
 
         outputCode.AppendLine("}")
@@ -290,7 +290,7 @@ Public Class LZButton
             outputCode.AppendLine(String.Format(" position: absolute;"))
             outputCode.AppendLine(String.Format(" display: table;"))
             If Me.TextOpacity < 1.0 Then
-                outputCode.AppendLine(String.Format(" opacity: {0};", Me.TextOpacity))
+                outputCode.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Me.TextOpacity))
             End If
             outputCode.AppendLine("}")
             outputCode.AppendLine()
@@ -468,7 +468,7 @@ Public Class LZButton
         ' Handle all background options
         If state.ApplyBackgroundImage AndAlso state.BackgroundImage.FileName.Length <> 0 Then
             Dim imageLink As String = outputFilePrefix & Path.GetFileName(state.BackgroundImage.FileName)
-            divStateVals.AddRange(WebsiteUtil.MakeCSSBackgroundWithImageStyleKVPList(imageLink, Me.BackgroundColor, New LayoutPadding(0), Me.BackgroundImageOptions))
+            divStateVals.AddRange(WebsiteUtil.MakeCSSBackgroundWithImageStyleKVPList(imageLink, If(state.ApplyBackgroundColor, state.BackgroundColor, Me.BackgroundColor), New LayoutPadding(0), state.BackgroundImageOptions))
         ElseIf state.ApplyGradient Then
             Dim theGradient As LayoutGradient = LayoutGradient.CreateLayoutGradient(state.GradientFirstColor.ToSystemColor(), state.GradientLastColor.ToSystemColor(), state.GradientMode)
             divStateVals.AddRange(WebsiteUtil.MakeCSSBackgroundStyleKVPList(theGradient))
@@ -486,16 +486,16 @@ Public Class LZButton
             Dim temp As Integer = padding.All
             If temp = -1 Then
                 divStateVals.Add(New KeyValuePair(Of String, String)("border-left", String.Format("{0}px solid {1}", padding.Left, state.BorderColor.ToHTMLHex())))
-                divStateVals.Add(New KeyValuePair(Of String, String)("border-right", String.Format("{0}px solid {1};", padding.Right, state.BorderColor.ToHTMLHex())))
-                divStateVals.Add(New KeyValuePair(Of String, String)("border-top", String.Format("{0}px solid {1};", padding.Top, state.BorderColor.ToHTMLHex())))
-                divStateVals.Add(New KeyValuePair(Of String, String)("border-bottom", String.Format("{0}px solid {1};", padding.Bottom, state.BorderColor.ToHTMLHex())))
+                divStateVals.Add(New KeyValuePair(Of String, String)("border-right", String.Format("{0}px solid {1}", padding.Right, state.BorderColor.ToHTMLHex())))
+                divStateVals.Add(New KeyValuePair(Of String, String)("border-top", String.Format("{0}px solid {1}", padding.Top, state.BorderColor.ToHTMLHex())))
+                divStateVals.Add(New KeyValuePair(Of String, String)("border-bottom", String.Format("{0}px solid {1}", padding.Bottom, state.BorderColor.ToHTMLHex())))
             Else
                 divStateVals.Add(New KeyValuePair(Of String, String)("border", String.Format("{0}px solid {1}", temp, state.BorderColor.ToHTMLHex())))
             End If
         End If
 
         If state.ApplyOpacity Then
-            divStateVals.Add(New KeyValuePair(Of String, String)("opacity", String.Format("{0}", state.Opacity)))
+            divStateVals.Add(New KeyValuePair(Of String, String)("opacity", String.Format(Globalization.CultureInfo.InvariantCulture, "{0}", state.Opacity)))
         End If
 
         If state.ApplyShift Then
@@ -524,7 +524,7 @@ Public Class LZButton
 
         ' The overlay is applied to the text paragraph rather than to the outer div.
         If state.ApplyBackgroundOverlay Then
-            pStateVals.Add(New KeyValuePair(Of String, String)("opacity", String.Format("{0}", state.OverlayOpacity)))
+            pStateVals.Add(New KeyValuePair(Of String, String)("opacity", String.Format(Globalization.CultureInfo.InvariantCulture, "{0}", state.OverlayOpacity)))
             pStateVals.Add(New KeyValuePair(Of String, String)("background", String.Format("{0}", state.OverlayColor.ToHTMLHex())))
         End If
 
