@@ -69,7 +69,7 @@ Public Class LZCustomClock
         sb.AppendLine()
 
         If IgnoreTextOpacity = False Then
-            sb.AppendLine(String.Format("div#{0}1", WebsiteUtil.WebSafeName(Name))) ' simply add a '1' at the end to mark the text opacity
+            sb.AppendLine(String.Format("div#{0}", WebsiteUtil.WebSafeName(Name))) ' same id as the clock div emitted in CreateWebsiteComponents
         Else
             sb.AppendLine(String.Format("div#{0}", WebsiteUtil.WebSafeName(Name)))
         End If
@@ -521,12 +521,16 @@ Public Class LZCustomClock
         formatStr = formatStr.Replace("+''+", "+")
         ' Each token was wrapped as "'+ expr +'". A pattern that starts or ends with a token
         ' leaves a dangling quote and plus, and stripping it lets the result go straight into
-        ' .html(...).
+        ' .html(...). Leading or trailing literal text is closed with a quote instead.
         If formatStr.StartsWith("'+ ") Then
             formatStr = formatStr.Remove(0, 3)
+        Else
+            formatStr = "'" & formatStr
         End If
         If formatStr.EndsWith(" +'") Then
             formatStr = formatStr.Remove(formatStr.Length - 3, 3)
+        Else
+            formatStr = formatStr & "'"
         End If
 
         Return formatStr
