@@ -58,10 +58,9 @@ Public Class LZCustomCurrentWeather : Inherits LayoutZone
                                      ByVal outputFilePrefix As String, ByVal EditMode As Boolean) As String
         Dim temp As New System.Text.StringBuilder("")
         temp.AppendLine()
-        ' When text opacity is not ignored, these rules target the id with "1" appended, not the
-        ' outer div written by CreateWebsiteComponents.
+        ' These rules target the outer div written by CreateWebsiteComponents.
         If IgnoreTextOpacity = False Then
-            temp.AppendLine($"div#{WebsiteUtil.WebSafeName(Name)}1")
+            temp.AppendLine($"div#{WebsiteUtil.WebSafeName(Name)}")
         Else
             temp.AppendLine($"div#{WebsiteUtil.WebSafeName(Name)}")
         End If
