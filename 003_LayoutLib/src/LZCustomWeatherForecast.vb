@@ -88,10 +88,10 @@ Public Class LZCustomWeatherForecast
     Private Function GeneratedStyles(ByVal websiteType As WebsiteCreator.WebSiteTypes, ByVal boptsMask As Integer, ByVal cc As CoordConvert, ByVal outputFilePrefix As String, ByVal EditMode As Boolean) As String
         Dim sb As New Text.StringBuilder("")
         sb.AppendLine()
-        ' When IgnoreTextOpacity is False, the rules target the id with "1" appended rather than
-        ' the outer div id written in CreateWebsiteComponents.
+        ' Whatever IgnoreTextOpacity is set to, the rules target the outer div id written in
+        ' CreateWebsiteComponents.
         If IgnoreTextOpacity = False Then
-            sb.AppendLine(String.Format("div#{0}1", WebsiteUtil.WebSafeName(Me.Name)))
+            sb.AppendLine(String.Format("div#{0}", WebsiteUtil.WebSafeName(Me.Name)))
         Else
             sb.AppendLine(String.Format("div#{0}", WebsiteUtil.WebSafeName(Me.Name)))
         End If
