@@ -126,7 +126,7 @@ Public Class LZDecorativeText
     End If
     ' At 1 or above the property is left out, which is the CSS default.
     If Opacity < 1 Then
-      sb.AppendLine(String.Format(" opacity: {0};", Opacity))
+      sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Opacity))
     End If
     sb.AppendLine("}")
     sb.AppendLine()
