@@ -106,7 +106,7 @@ Public Class LZFormattedText
       End If
     End If
     If Opacity < 1.0 Then
-      sb.AppendLine(String.Format(" opacity: {0};", Opacity))
+      sb.AppendLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Opacity))
     End If
     ' The p rule always sets the font. This also puts it on the div, for text outside a p.
     If IncludeFontStylesInDiv Then
@@ -134,7 +134,7 @@ Public Class LZFormattedText
       sb.AppendLine(String.Format(" position: absolute;"))
       sb.AppendLine(String.Format(" display: table;"))
       If Me.TextOpacity < 1.0 Then
-        sb.AppendLine(String.Format(" opacity: {0};", TextOpacity))
+        sb.AppendLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, " opacity: {0};", TextOpacity))
       End If
 
       sb.AppendLine("}")
@@ -299,7 +299,7 @@ Public Class LZFormattedText
     ' value.
     Dim nRe As New Regex("[0-9]+")
     Do
-      nFind = HtmlText.IndexOf("font-size:", nFind + 1)
+      nFind = HtmlText.IndexOf("font-size:", nFind)
       If nFind >= 0 Then
         Dim mat As Match = nRe.Match(HtmlText, nFind)
         If mat.Success Then
