@@ -593,12 +593,12 @@ Public Class LZHtmlWidget
             End If
 
             If (allbval = -1) Then
-                retval.AppendLine(String.Format(" border-left: {0}px solid {1};", convertedDS.Left, Me.BackgroundColor.ToHTMLHex))
-                retval.AppendLine(String.Format(" border-right: {0}px solid {1};", convertedDS.Right, Me.BackgroundColor.ToHTMLHex))
-                retval.AppendLine(String.Format(" border-top: {0}px solid {1};", convertedDS.Top, Me.BackgroundColor.ToHTMLHex))
-                retval.AppendLine(String.Format(" border-bottom: {0}px solid {1};", convertedDS.Bottom, Me.BackgroundColor.ToHTMLHex))
+                retval.AppendLine(String.Format(" border-left: {0}px solid {1};", convertedDS.Left, BorderColor.ToHTMLHex))
+                retval.AppendLine(String.Format(" border-right: {0}px solid {1};", convertedDS.Right, BorderColor.ToHTMLHex))
+                retval.AppendLine(String.Format(" border-top: {0}px solid {1};", convertedDS.Top, BorderColor.ToHTMLHex))
+                retval.AppendLine(String.Format(" border-bottom: {0}px solid {1};", convertedDS.Bottom, BorderColor.ToHTMLHex))
             Else
-                retval.AppendLine(String.Format(" border: {0}px solid {1};", allbval, Me.BackgroundColor.ToHTMLHex))
+                retval.AppendLine(String.Format(" border: {0}px solid {1};", allbval, BorderColor.ToHTMLHex))
             End If
 
         End If
