@@ -222,8 +222,8 @@ Public Class LZImage
     End Function
 
     ''' <summary>
-    ''' Border size and radii are scaled with the ratio-preserving conversion; position and size are
-    ''' left to the base class.
+    ''' Border size and radii are scaled with the ratio-preserving conversion; the area's position and
+    ''' size are left to the base class, and the custom background position and size are scaled here.
     ''' </summary>
     Public Overrides Sub AdjustCoordinates(ByVal cc As CoordConvert)
         MyBase.AdjustCoordinates(cc)
@@ -235,6 +235,11 @@ Public Class LZImage
         BorderRadiusTopRight = cc.ConvertMaintainRatio(BorderRadiusTopRight)
         BorderRadiusBottomLeft = cc.ConvertMaintainRatio(BorderRadiusBottomLeft)
         BorderRadiusBottomRight = cc.ConvertMaintainRatio(BorderRadiusBottomRight)
+
+        CustomLeftX = cc.ConvertX(CustomLeftX)
+        CustomTopY = cc.ConvertY(CustomTopY)
+        CustomWidth = cc.ConvertWidth(CustomWidth)
+        CustomHeight = cc.ConvertHeight(CustomHeight)
     End Sub
 
 End Class
