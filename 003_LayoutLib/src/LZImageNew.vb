@@ -264,6 +264,10 @@ Public Class LZImageNew
                         marginY = (availHeight - computedSize.Height) / 2
                         imgText.Append(String.Format(" style='margin-left:{0}px; margin-top:{1}px;'", marginX, marginY))
 
+                    Case Else
+
+                        ' Other resizing options use the HTML setting to scale the image to the available space.
+                        imgText.Append(String.Format(" width=""{0}"" height=""{1}""", availWidth, availHeight))
 
                 End Select
 
