@@ -133,7 +133,7 @@ Public Class LZImageViewer : Inherits LayoutZone
 
         ' At 1.0 or above nothing is written, so the element stays fully opaque.
         If Opacity < 1.0 Then
-            bStyle.AppendLine($" opacity: {Opacity};")
+            bStyle.AppendLine($" opacity: {Opacity.ToString(System.Globalization.CultureInfo.InvariantCulture)};")
         End If
 
         bStyle.AppendLine("}")  'end bgnd style
