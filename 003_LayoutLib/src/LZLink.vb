@@ -244,8 +244,8 @@ Public Class LZLink : Inherits LayoutZone
         bStyle.AppendLine("}")       ' This CSS element is for the text
         bStyle.AppendLine()        ' terminate
 
-        bStyle.AppendLine($"div#{WebsiteUtil.WebSafeName(Me.Name)} a:hover")
-        bStyle.AppendLine($"div#{WebsiteUtil.WebSafeName(Me.Name)} a:focus")
+        bStyle.AppendLine($"div#{WebsiteUtil.WebSafeName(Me.Name)} a:hover,")
+        bStyle.AppendLine($"div#{WebsiteUtil.WebSafeName(Me.Name)} a:focus,")
         bStyle.AppendLine($"div#{WebsiteUtil.WebSafeName(Me.Name)} a:active")
 
         bStyle.AppendLine()
