@@ -235,7 +235,7 @@ Public Class LZRssFeed2
             If (sectionTopY <> -1) Then
                 ' The section top is in the zone's coordinates before conversion. The left is
                 ' 0 because the section sits inside the zone div.
-                Scss.AppendLine(String.Format(" top: {0}px;", cc.ConvertWidth(sectionTopY)))
+                Scss.AppendLine(String.Format(" top: {0}px;", cc.ConvertHeight(sectionTopY)))
                 Scss.AppendLine(String.Format(" left: {0}px;", 0))
                 Scss.AppendLine(String.Format(" width: {0}px;", txtWidth))
                 Scss.AppendLine(String.Format(" height: {0}px;", cc.ConvertHeight(sectionHeight)))
