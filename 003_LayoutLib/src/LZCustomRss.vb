@@ -67,10 +67,10 @@ Public Class LZCustomRss
     Dim sbStyle As New System.Text.StringBuilder("")
 
     sbStyle.AppendLine()
-    ' When text opacity is not ignored, the style targets the id with suffix "1" instead of the
-    ' plain id.
+    ' Either way the style targets the plain id, the one the outer div in
+    ' CreateWebsiteComponents has.
     If (IgnoreTextOpacity = False) Then
-      sbStyle.AppendLine($"div#{WebsiteUtil.WebSafeName(Name)}1")
+      sbStyle.AppendLine($"div#{WebsiteUtil.WebSafeName(Name)}")
     Else
       sbStyle.AppendLine($"div#{WebsiteUtil.WebSafeName(Name)}")
     End If

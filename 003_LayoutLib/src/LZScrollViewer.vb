@@ -64,7 +64,7 @@ Public Class LZScrollViewer
         sb.AppendLine()
 
         If IgnoreTextOpacity = False Then
-            sb.AppendLine(String.Format("div#{0}1", WebsiteUtil.WebSafeName(Name)))
+            sb.AppendLine(String.Format("div#{0}", WebsiteUtil.WebSafeName(Name)))
         Else
             sb.AppendLine(String.Format("div#{0}", WebsiteUtil.WebSafeName(Name)))
         End If
