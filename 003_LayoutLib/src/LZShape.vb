@@ -122,10 +122,10 @@ Public Class LZShape
         sb.AppendLine(String.Format("div#s{0}", WebsiteUtil.WebSafeName(Name)))
         sb.AppendLine("{")
 
-        ' The inner div repeats the opacity, and CSS opacity multiplies down the tree. Example:
-        ' 0.5 on both divs shows the shape at 0.25.
+        ' The inner div stays fully opaque, since CSS opacity multiplies down the tree and the
+        ' outer div already applies it. Example: 0.5 on the outer div shows the shape at 0.5.
         If Opacity < 1.0 Then
-            sb.AppendLine(String.Format(" opacity: {0};", Opacity))
+            sb.AppendLine(" opacity: 1;")
         End If
 
         sb.AppendLine(" padding:0;")
