@@ -290,7 +290,7 @@ Public Class LZTable
             js = js.Replace("$UPDATE_MINUTES$", AutoLoadUpdateMinutes)
 
             ' now comment out update unless the data comes over http
-            If urlname.Contains("http://") Then
+            If urlname.Contains("http://") OrElse urlname.Contains("https://") Then
                 js = js.Replace("$COMMENT_UPDATE$", "")
             Else
                 js = js.Replace("$COMMENT_UPDATE$", "//")
@@ -446,6 +446,7 @@ Public Class LZTable
                     If textNum2 = "&nbsp;" Then
                         textNum2 = ""
                     End If
+                    textNum2 = textNum2.Replace("""", "&quot;")
 
                     ' Widths go on the first row only. With the fixed table layout set in the CSS,
                     ' first-row cells decide the column widths.
@@ -618,11 +619,11 @@ Public Class LZTable
         If xmlStart <> -1 Then
             ' Omit and & any other charaters...
 
-            instr = instr.Replace("&amp;", "&")
             instr = instr.Replace("&lt;", "<")
             instr = instr.Replace("&gt;", ">")
             instr = instr.Replace("&quot;", Chr(34))
             instr = instr.Replace("&apos;", Chr(39)) '  Chr(39) is single quote
+            instr = instr.Replace("&amp;", "&")
         End If
 
         Return instr
@@ -837,7 +838,7 @@ Public Class LZTable
         s.AppendLine(String.Format("table#{0}t", WebsiteUtil.WebSafeName(Name)))
         s.AppendLine("{")
         s.AppendLine(String.Format(" color: {0};", ForegroundColor.ToHTMLHex()))
-        s.AppendLine(String.Format(" border: {0}px solid {1};", TableBorderSize, ForegroundColor.ToHTMLHex))
+        s.AppendLine(String.Format(" border: {0}px solid {1};", TableBorderSize, TableBorderColor.ToHTMLHex))
 
         s.AppendLine(String.Format(" width: {0}px;", cc.ConvertWidth(Width)))
         s.AppendLine(String.Format(" height: {0}px;", cc.ConvertHeight(Height)))
@@ -952,10 +953,10 @@ Public Class LZTable
             For col = 0 To (Me.NumberOfCols - 1)
                 ' column widths are shared by all rows - convert them once
                 If row = 0 AndAlso col < Me.ColumnWidths.Count Then
-                    ' Only widths not marked AutoSize are converted. Auto-sized columns keep their
-                    ' stored value.
+                    ' Only pixel widths not marked AutoSize are converted. Auto-sized and percent
+                    ' columns keep their stored value.
                     Dim tableColumnWidth As LayoutTableColumnWidth = Me.ColumnWidths.Item(col)
-                    If tableColumnWidth.AutoSize = True Then
+                    If tableColumnWidth.AutoSize = True OrElse tableColumnWidth.WidthUnit <> LayoutTableColumnWidth.WidthUnitTypes.pixels Then
                     Else
                         tableColumnWidth.Width = cc.ConvertWidth(tableColumnWidth.Width)
                     End If
