@@ -155,7 +155,7 @@ Public Class LZCustomClock
 
         ' Opacity 1 is the default and emits nothing.
         If Opacity < 1 Then
-            sb.AppendLine(String.Format(" opacity: {0};", Opacity))
+            sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Opacity))
         End If
         sb.AppendLine("}")
 

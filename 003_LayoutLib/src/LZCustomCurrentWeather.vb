@@ -123,7 +123,7 @@ Public Class LZCustomCurrentWeather : Inherits LayoutZone
 
         ' Only written below 1, so a fully opaque zone gets no opacity rule.
         If Me.Opacity < 1.0 Then
-            temp.AppendLine($" opacity: {Me.Opacity};")
+            temp.AppendLine($" opacity: {Me.Opacity.ToString(Globalization.CultureInfo.InvariantCulture)};")
         End If
         temp.AppendLine("}")
         temp.AppendLine()

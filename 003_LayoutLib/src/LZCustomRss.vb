@@ -146,7 +146,7 @@ Public Class LZCustomRss
 
     ' Opacity is written only when below 1, so the default adds no rule.
     If (Me.Opacity < 1) Then
-      sbStyle.AppendLine($" opacity: {Opacity};")
+      sbStyle.AppendLine($" opacity: {Opacity.ToString(Globalization.CultureInfo.InvariantCulture)};")
     End If
 
     sbStyle.AppendLine("}")

@@ -151,7 +151,7 @@ Public Class LZHtmlWidget
         ' At 1.0 or above the property is left out, so the browser default of fully opaque
         ' applies.
         If (Opacity < 1.0) Then
-            retval.AppendLine(String.Format(" opacity: {0};", Me.Opacity))
+            retval.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Me.Opacity))
         End If
 
         If (Me.ScaleToFit) Then
@@ -610,7 +610,7 @@ Public Class LZHtmlWidget
         End If
 
         If (Opacity < 1.0) Then
-            retval.AppendLine(String.Format(" opacity: {0};", Me.Opacity))
+            retval.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Me.Opacity))
         End If
 
 

@@ -180,7 +180,7 @@ Public Class LZImageNew
 
         ' Write out the Opacity.
         If Opacity < 1 Then
-            html.AppendLine(String.Format(" opacity: {0};", Opacity))
+            html.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Opacity))
         End If
 
         html.AppendLine("}")

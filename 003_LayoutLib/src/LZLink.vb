@@ -163,7 +163,7 @@ Public Class LZLink : Inherits LayoutZone
             bStyle.AppendLine($" border-radius: {cc.ConvertX(Me.BorderRadius)}px;")
         End If
         If Opacity < 1.0 Then
-            bStyle.AppendLine($" opacity: {Opacity};")
+            bStyle.AppendLine($" opacity: {Opacity.ToString(Globalization.CultureInfo.InvariantCulture)};")
         End If
         bStyle.AppendLine("}")  'end bgnd style
         bStyle.AppendLine()
@@ -189,7 +189,7 @@ Public Class LZLink : Inherits LayoutZone
             bStyle.AppendLine($" position: absolute;")
             bStyle.AppendLine($" display: table;")
             If Me.TextOpacity < 1.0 Then
-                bStyle.AppendLine($" opacity: {Me.TextOpacity};")
+                bStyle.AppendLine($" opacity: {Me.TextOpacity.ToString(Globalization.CultureInfo.InvariantCulture)};")
             End If
             bStyle.AppendLine("}")
             bStyle.AppendLine()

@@ -167,7 +167,7 @@ Public Class LZRssFeed2
         End If
         ' Opacity is written only below 1, so the default of 1.0 adds no rule.
         If (Opacity < 1.0R) Then
-            Scss.AppendLine(String.Format(" opacity: {0};", Me.Opacity))
+            Scss.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Me.Opacity))
         End If
         Scss.AppendLine("}")
         Scss.AppendLine()

@@ -133,7 +133,7 @@ Public Class LZScrollViewer
 
         ' Opacity is written only below 1.0, so 1.0 or more leaves the CSS default.
         If Opacity < 1.0 Then
-            sb.AppendLine(String.Format(" opacity: {0};", Opacity))
+            sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Opacity))
         End If
 
         sb.AppendLine("}")

@@ -112,7 +112,7 @@ Public Class LZShape
         End If
 
         If Opacity < 1.0 Then
-            sb.AppendLine(String.Format(" opacity: {0};", Opacity))
+            sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Opacity))
         End If
 
         sb.AppendLine("}")
@@ -149,7 +149,7 @@ Public Class LZShape
                 ' VB "/" yields a Double, so an odd width such as 45 gives a 22.5px radius.
                 ' Unequal sides use 50%, which draws an ellipse.
                 If shapeWidth = shapeHeight Then
-                    sb.AppendLine(String.Format(" border-radius: {0}px;", shapeWidth / 2))
+                    sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " border-radius: {0}px;", shapeWidth / 2))
                 Else
                     sb.AppendLine(String.Format(" border-radius: 50%;"))
                 End If
@@ -164,27 +164,27 @@ Public Class LZShape
 
                 If RotationDegrees = 0 Then
 
-                    sb.AppendLine(String.Format(" border-left: {0}px solid transparent;", shapeWidth / 2))
-                    sb.AppendLine(String.Format(" border-right: {0}px solid transparent;", shapeWidth / 2))
+                    sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " border-left: {0}px solid transparent;", shapeWidth / 2))
+                    sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " border-right: {0}px solid transparent;", shapeWidth / 2))
                     sb.AppendLine(String.Format(" border-bottom: {0}px solid {1};", shapeHeight, ForegroundColor.ToHTMLHex()))
 
                 ElseIf RotationDegrees = 90 Then
 
-                    sb.AppendLine(String.Format(" border-top: {0}px solid transparent;", shapeHeight / 2))
+                    sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " border-top: {0}px solid transparent;", shapeHeight / 2))
                     sb.AppendLine(String.Format(" border-left: {0}px solid {1};", shapeWidth, ForegroundColor.ToHTMLHex()))
-                    sb.AppendLine(String.Format(" border-bottom: {0}px solid transparent;", shapeHeight / 2))
+                    sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " border-bottom: {0}px solid transparent;", shapeHeight / 2))
 
                 ElseIf RotationDegrees = 180 Then
 
-                    sb.AppendLine(String.Format(" border-left: {0}px solid transparent;", shapeWidth / 2))
-                    sb.AppendLine(String.Format(" border-right: {0}px solid transparent;", shapeWidth / 2))
+                    sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " border-left: {0}px solid transparent;", shapeWidth / 2))
+                    sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " border-right: {0}px solid transparent;", shapeWidth / 2))
                     sb.AppendLine(String.Format(" border-top: {0}px solid {1};", shapeHeight, ForegroundColor.ToHTMLHex()))
 
                 ElseIf RotationDegrees = 270 Then
 
-                    sb.AppendLine(String.Format(" border-top: {0}px solid transparent;", shapeHeight / 2))
+                    sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " border-top: {0}px solid transparent;", shapeHeight / 2))
                     sb.AppendLine(String.Format(" border-right: {0}px solid {1};", shapeWidth, ForegroundColor.ToHTMLHex()))
-                    sb.AppendLine(String.Format(" border-bottom: {0}px solid transparent;", shapeHeight / 2))
+                    sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " border-bottom: {0}px solid transparent;", shapeHeight / 2))
 
                 End If
         End Select

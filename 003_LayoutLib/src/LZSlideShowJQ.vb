@@ -188,7 +188,7 @@ Public Class LZSlideShowJQ
 
                 ' Opacity is written only below 1. A value of 1 or more leaves the property out.
                 If (Me.Opacity < 1) Then
-                    ss.AppendLine(String.Format(" opacity: {0};", Me.Opacity))
+                    ss.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Me.Opacity))
                 End If
 
                 ss.AppendLine("}")

@@ -798,7 +798,7 @@ Public Class LZTable
 
         ' Omitted at 1.0 because that is the CSS default.
         If Opacity < 1.0 Then
-            s.AppendLine(String.Format(" opacity: {0};", Opacity))
+            s.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Opacity))
         End If
 
         s.AppendLine("}")
@@ -822,7 +822,7 @@ Public Class LZTable
             s.AppendLine(String.Format(" position: absolute;"))
             s.AppendLine(String.Format(" display: table;"))
             If TextOpacity < 1.0 Then
-                s.AppendLine(String.Format(" opacity: {0};", TextOpacity))
+                s.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", TextOpacity))
             End If
 
             s.AppendLine("}")
@@ -895,7 +895,7 @@ Public Class LZTable
 
             ' Example: Height 240 with 8 rows gives a row of 30. Minus 2 that is 28, then
             ' converted. The font is two-thirds of the converted height, kept as a Double.
-            s.AppendLine(String.Format(" font-size: {0}px;", CDbl(HeightPx * 2) / 3))
+            s.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " font-size: {0}px;", CDbl(HeightPx * 2) / 3))
 
             s.AppendLine(String.Format(" font-weight: {0};", Me.TextProperties.FontWeight))
             s.AppendLine(String.Format(" font-style: {0};", Me.TextProperties.FontStyle))

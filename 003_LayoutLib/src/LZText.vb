@@ -101,7 +101,7 @@ Public Class LZText
         End If
         ' Opacity is written only below 1, so 1 or more leaves the property out.
         If Me.Opacity < 1 Then
-            sb.AppendLine(String.Format(" opacity: {0};", Me.Opacity))
+            sb.AppendLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Me.Opacity))
         End If
         If Me.IncludeFontStylesInDiv Then
             sb.AppendLine(String.Format(" font-family: {0};", LayoutTextProperties.htmlSafeFontFamily(Me.TextProperties.FontFamily)))
@@ -128,7 +128,7 @@ Public Class LZText
             ' TextOpacity applies only to this inner box, so the outer background opacity is kept
             ' apart from it.
             If Me.TextOpacity < 1 Then
-                sb.AppendLine(String.Format(" opacity: {0};", Me.TextOpacity))
+                sb.AppendLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Me.TextOpacity))
             End If
             sb.AppendLine("}")
             sb.AppendLine()

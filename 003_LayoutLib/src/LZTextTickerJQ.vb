@@ -214,7 +214,7 @@ Public Class LZTextTickerJQ
 
         If Opacity < 1.0 Then
             'Note: opacity affects both the text and the background
-            rv.AppendLine($" opacity: {Opacity}; ")
+            rv.AppendLine($" opacity: {Opacity.ToString(Globalization.CultureInfo.InvariantCulture)}; ")
         End If
 
         rv.AppendLine("}")
@@ -259,7 +259,7 @@ Public Class LZTextTickerJQ
             ' IgnoreTextOpacity is False.
             If TextOpacity < 1.0 Then
                 'Affects just the text opacity
-                rv.AppendLine($" opacity: {TextOpacity}; ")
+                rv.AppendLine($" opacity: {TextOpacity.ToString(Globalization.CultureInfo.InvariantCulture)}; ")
             End If
             rv.AppendLine("}")
             rv.AppendLine()

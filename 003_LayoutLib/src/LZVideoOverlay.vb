@@ -174,7 +174,7 @@ Public Class LZVideoOverlay
 
         ' Opacity is written only below 1.0; fully opaque needs no rule.
         If (Opacity < 1.0) Then
-            sb.AppendLine(String.Format(" opacity: {0};", Opacity))
+            sb.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Opacity))
         End If
 
         sb.AppendLine("}")
