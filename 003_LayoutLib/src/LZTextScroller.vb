@@ -74,7 +74,7 @@ Public Class LZTextScroller
         Else
             jscSharedVars.AddVar(String.Format("{0}_intMoveIncrement", safeName), String.Format("-{0}", MovementIncrement))
         End If
-        jscSharedVars.AddVar(intTimeIncrementName, "30") ' This is a javascript timer setting in milliseconds.
+        jscSharedVars.AddVar(intTimeIncrementName, ScrollUpdateMS.ToString()) ' This is a javascript timer setting in milliseconds.
 
         componentList.Add(jscSharedVars)
         If UseRSSFeedAsTextSource = False Then
@@ -249,7 +249,7 @@ Public Class LZTextScroller
         ' Opacity is only written when below 1.0. Values of 1.0 or above leave the browser
         ' default.
         If Opacity < 1.0 Then
-            tmpBuilder.AppendLine(String.Format(" opacity: {0};", Opacity))
+            tmpBuilder.AppendLine(String.Format(Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Opacity))
         End If
         tmpBuilder.AppendLine("}")
         tmpBuilder.AppendLine()
