@@ -167,6 +167,7 @@ Public Class LZTextTicker
     Public Overrides Sub AdjustCoordinates(cc As CoordConvert)
         MyBase.AdjustCoordinates(cc)
         TextPadding = TextPadding.ConvertCoordinates(cc)
+        BackgroundImagePadding = BackgroundImagePadding.ConvertCoordinates(cc)
         TextProperties = TextProperties.ConvertCoordinates(cc)
 
         ' we just average the ratio to keep the shape of a corner radius.

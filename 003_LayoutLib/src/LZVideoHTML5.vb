@@ -293,6 +293,7 @@ Public Class LZVideoHTML5
     ''' </summary>
     Public Overrides Sub AdjustCoordinates(ByVal cc As CoordConvert)
         MyBase.AdjustCoordinates(cc)
+        BackgroundImagePadding = BackgroundImagePadding.ConvertCoordinates(cc)
 
         BorderRadius = cc.ConvertMaintainRatio(BorderRadius)
 
