@@ -121,6 +121,9 @@ Public Class LZTextTickerJQ
         ' This id must match the selector in the cycle call and in the styles. Cycle treats each
         ' direct child div as one slide, and an empty TextList leaves the container with no
         ' slides.
+        If Not IgnoreTextOpacity Then
+            rv.AppendLine($"    <div id=""{pfx}1""></div>")
+        End If
         rv.AppendLine($"    <div id=""{pfx}"">")
 
         For Each s As String In TextList
