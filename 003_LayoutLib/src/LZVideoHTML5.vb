@@ -62,7 +62,7 @@ Public Class LZVideoHTML5
             ' This path (prefix plus bare file name) must match the one GetAdditionalFileList
             ' writes the resized image to, or the CSS points at a file that is never produced.
             Dim s2 As String = outputFilePrefix & System.IO.Path.GetFileName(BackgroundImage.FileName)
-            rv.Append(WebsiteUtil.MakeCSSBackgroundWithImageStyle(s2, BackgroundColor, New LayoutPadding(0), BackgroundImageOptions))
+            rv.Append(WebsiteUtil.MakeCSSBackgroundWithImageStyle(s2, BackgroundColor, cc.ConvertPadding(BackgroundImagePadding), BackgroundImageOptions))
         ElseIf GradientEnable Then
             Dim bkgd As LayoutGradient = LayoutGradient.CreateLayoutGradient(GradientFirstColor.ToSystemColor, GradientLastColor.ToSystemColor, GradientMode)
             rv.Append(WebsiteUtil.MakeCSSBackgroundStyle(bkgd))
@@ -122,7 +122,7 @@ Public Class LZVideoHTML5
         ' Values of 1.0 or more emit nothing.
         If Opacity < 1.0 Then
             'Note: opacity affects both the text and the background
-            rv.AppendLine($" opacity: {Opacity};")
+            rv.AppendLine($" opacity: {Opacity.ToString(System.Globalization.CultureInfo.InvariantCulture)};")
         End If
 
         If CustomStyles <> String.Empty Then
