@@ -117,7 +117,7 @@ Public Class LZWebsite
 
         ' Opacity is only written below 1.0, so fully opaque zones carry no opacity rule.
         If Opacity < 1.0 Then
-            s.AppendLine(String.Format(" opacity: {0};", Opacity))
+            s.AppendLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Opacity))
         End If
 
         s.AppendLine("}")
