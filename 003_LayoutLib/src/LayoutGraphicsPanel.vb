@@ -126,7 +126,7 @@ Public Class LayoutGraphicsPanel
         sp.spImage = Nothing
         sp.textP = textProp
         sp.bgcolor = bgcolor
-        sp.fgcolor = ColorUtils.GetContrastingColor(bgcolor, Color.Black, Color.White)
+        sp.fgcolor = fgcolor
         AddSubPanel(sp)
     End Sub
 
@@ -194,7 +194,7 @@ Public Class LayoutGraphicsPanel
     Public Sub AddImagePanel(ByVal LeftX As Integer, ByVal TopY As Integer, ByVal Width As Integer, ByVal Height As Integer, ByVal bgImage As LayoutImage, ByVal resizeMode As imageResizeMode, ByVal imgAlign As imageAlign, ByVal bgcolor As Color)
         Dim sp As New SubPanel
         Dim bImage As System.Drawing.Bitmap = Nothing
-        If (bgImage.FileName.Length <> 0) Then
+        If Not IsNothing(bgImage) AndAlso (bgImage.FileName.Length <> 0) Then
             Try
                 bImage = New System.Drawing.Bitmap(bgImage.FileName)
             Catch ex As Exception
@@ -273,6 +273,7 @@ Public Class LayoutGraphicsPanel
         Dim bgCorloredBrush As New SolidBrush(mBackgroundColor)
         gr.InterpolationMode = InterpolationMode.HighQualityBicubic
         gr.FillRectangle(bgCorloredBrush, 0, 0, mWidth, mHeight)
+        bgCorloredBrush.Dispose()
 
 
         ' Panels are drawn in the order they were added, so later panels cover earlier ones. Level
@@ -337,21 +338,26 @@ Public Class LayoutGraphicsPanel
                         End If
                         ' The outer rounding uses the full radius in panel coordinates, and its
                         ' corners are left transparent so whatever lies beneath shows through.
+                        phGr.Dispose()
                         If spanel.borderRadius <> 0 Then
-                            baseBmap = RoundCorners(baseBmap, spanel.borderRadius, Color.Transparent)
+                            Dim roundedBmap As Bitmap = RoundCorners(baseBmap, spanel.borderRadius, Color.Transparent)
+                            baseBmap.Dispose()
+                            baseBmap = roundedBmap
                         End If
                         ' Opacity 1 means the bitmap is drawn as it is. Any other value fades the
                         ' entire panel, border included.
                         If spanel.opacity <> 1 Then
                             Dim myImage As Bitmap = ChangeOpacity(baseBmap, spanel.opacity)
                             gr.DrawImage(myImage, spanel.XLoc, spanel.YLoc)
+                            myImage.Dispose()
                         Else
                             gr.DrawImage(baseBmap, spanel.XLoc, spanel.YLoc)
                         End If
+                        baseBmap.Dispose()
                     ' Text is drawn on its own transparent bitmap so that opacity can fade the
                     ' text and its background together.
                     Case subPanelType.super_text
-                        If spanel.Width = 0 OrElse spanel.Height = 0 Then
+                        If spanel.Width = 0 OrElse spanel.Height = 0 OrElse spanel.textP.pixelHeight <= 0 Then
                             'skip
                         Else
                             Dim baseBmap As New Bitmap(spanel.Width, spanel.Height)
@@ -397,18 +403,26 @@ Public Class LayoutGraphicsPanel
                             ' left and right padding of 10 gives a text area 180 wide starting at
                             ' x = 10.
                             Dim strRect As New RectangleF(0 + tpad.Left, 0 + tpad.Top, spanel.Width - (tpad.Right + tpad.Left), spanel.Height - (tpad.Top + tpad.Bottom))
+                            Dim fgBrush As New SolidBrush(spanel.fgcolor)
                             If spanel.textP.AutoWrap Then
-                                phGr.DrawString(spanel.textP.text, theFont, New SolidBrush(spanel.fgcolor), strRect, sFormat)
+                                phGr.DrawString(spanel.textP.text, theFont, fgBrush, strRect, sFormat)
                             Else
                                 ' With NoWrap, a line longer than the rectangle stays on one line
                                 ' and is clipped at the edge instead of breaking.
                                 sFormat.FormatFlags = StringFormatFlags.NoWrap
-                                phGr.DrawString(spanel.textP.text, theFont, New SolidBrush(spanel.fgcolor), strRect, sFormat)
+                                phGr.DrawString(spanel.textP.text, theFont, fgBrush, strRect, sFormat)
                             End If
+                            fgBrush.Dispose()
+                            sFormat.Dispose()
+                            theFont.Dispose()
+                            phGr.Dispose()
                             If spanel.opacity <> 1 Then
-                                baseBmap = ChangeOpacity(baseBmap, spanel.opacity)
+                                Dim fadedBmap As Bitmap = ChangeOpacity(baseBmap, spanel.opacity)
+                                baseBmap.Dispose()
+                                baseBmap = fadedBmap
                             End If
                             gr.DrawImage(baseBmap, spanel.XLoc, spanel.YLoc)
+                            baseBmap.Dispose()
                         End If
                     Case subPanelType.image
                         ' Only stretching to the full panel size, or centering at natural size,
@@ -422,7 +436,7 @@ Public Class LayoutGraphicsPanel
                                 ' beneath.
                                 Dim newImage2 As Bitmap = RoundCorners(newImage, spanel.borderRadius, spanel.bgcolor)
                                 If spanel.opacity <> 1 Then
-                                    Dim myImage As Bitmap = ChangeOpacity(newImage2, 0.5)
+                                    Dim myImage As Bitmap = ChangeOpacity(newImage2, spanel.opacity)
                                     gr.DrawImage(myImage, spanel.XLoc, spanel.YLoc)
                                 Else
                                     gr.DrawImage(newImage2, spanel.XLoc, spanel.YLoc)
@@ -433,6 +447,7 @@ Public Class LayoutGraphicsPanel
                         ElseIf spanel.resize = imageResizeMode.none AndAlso spanel.align = imageAlign.center Then
                             Dim bgca As New SolidBrush(spanel.bgcolor)
                             gr.FillRectangle(bgca, spanel.XLoc, spanel.YLoc, spanel.Width, spanel.Height)
+                            bgca.Dispose()
                             ' Rounding works as in the super panel. Here, however, an image larger
                             ' than the panel draws past the panel's edges onto the canvas, because
                             ' nothing clips it.
@@ -443,6 +458,7 @@ Public Class LayoutGraphicsPanel
                     Case subPanelType.blank
                         Dim bgca As New SolidBrush(spanel.bgcolor)
                         gr.FillRectangle(bgca, spanel.XLoc, spanel.YLoc, spanel.Width, spanel.Height)
+                        bgca.Dispose()
                     Case subPanelType.text
                         ' This check never triggers for sizes already filtered out above; it only
                         ' repeats that guard.
@@ -502,20 +518,27 @@ Public Class LayoutGraphicsPanel
                                 End Select
                                 Dim rcTextPadding As LayoutPadding = spanel.textP.textPadding
                                 Dim strRect As New RectangleF(0 + rcTextPadding.Left, 0 + rcTextPadding.Top, spanel.Width - (rcTextPadding.Right + rcTextPadding.Left), spanel.Height - (rcTextPadding.Top + rcTextPadding.Bottom))
+                                Dim fgBrush As New SolidBrush(spanel.fgcolor)
                                 If spanel.textP.AutoWrap Then
-                                    phGr.DrawString(spanel.textP.text, theFont, New SolidBrush(spanel.fgcolor), strRect, sFormat)
+                                    phGr.DrawString(spanel.textP.text, theFont, fgBrush, strRect, sFormat)
                                 Else
                                     'allows one long line to fit in, and doesnt wrap.
                                     sFormat.FormatFlags = StringFormatFlags.NoWrap
-                                    phGr.DrawString(spanel.textP.text, theFont, New SolidBrush(spanel.fgcolor), strRect, sFormat)
+                                    phGr.DrawString(spanel.textP.text, theFont, fgBrush, strRect, sFormat)
                                 End If
+                                fgBrush.Dispose()
+                                sFormat.Dispose()
+                                theFont.Dispose()
 
                                 gr.DrawImage(baseBmap, spanel.XLoc, spanel.YLoc)
                             End If
+                            phGr.Dispose()
+                            baseBmap.Dispose()
                         End If
                 End Select
             End If
         Next
+        gr.Dispose()
         Dim retBmap As Bitmap
         ' When the sizes match, the working canvas itself is returned without a copy. Otherwise it
         ' is scaled to the requested size.
@@ -523,6 +546,7 @@ Public Class LayoutGraphicsPanel
             retBmap = startBMap
         Else
             retBmap = ImageScaler.ResizeImage(outputWidth, outputHeight, startBMap)
+            startBMap.Dispose()
         End If
 
         Return retBmap
@@ -672,6 +696,9 @@ Public Class LayoutGraphicsPanel
         ' FillPath joins the end of each arc to the start of the next with straight edges and
         ' closes the figure.
         g.FillPath(Brush, gp)
+        gp.Dispose()
+        Brush.Dispose()
+        g.Dispose()
         Return RoundedImage
     End Function
 
