@@ -4,6 +4,30 @@ Imports System.IO
 Imports System.Text
 
 Public Class ObjectSerializer
+    Private Shared ReadOnly serializerCache As New Dictionary(Of String, XmlSerializer)
+
+    Private Shared Function GetSerializer(ByVal type As Type, ByVal rootname As String, ByVal extraTypes() As Type, ByVal withExtra As Boolean) As XmlSerializer
+        Dim key As New StringBuilder(If(withExtra, "E", "R"))
+        key.Append(vbNullChar).Append(type.AssemblyQualifiedName).Append(vbNullChar).Append(rootname)
+        If extraTypes IsNot Nothing Then
+            For Each t As Type In extraTypes
+                key.Append(vbNullChar).Append(If(t Is Nothing, "", t.AssemblyQualifiedName))
+            Next
+        End If
+        SyncLock serializerCache
+            Dim ser As XmlSerializer = Nothing
+            If Not serializerCache.TryGetValue(key.ToString, ser) Then
+                Dim xroot As New XmlRootAttribute(rootname)
+                If withExtra Then
+                    ser = New XmlSerializer(type, New XmlAttributeOverrides, extraTypes, xroot, "")
+                Else
+                    ser = New XmlSerializer(type, xroot)
+                End If
+                serializerCache(key.ToString) = ser
+            End If
+            Return ser
+        End SyncLock
+    End Function
     ''' <summary>
     ''' Uses the runtime type of the object rather than the declared type, so a Nothing argument
     ''' fails at GetType. The empty namespace mapping and omitted declaration keep the output to the
@@ -58,9 +82,8 @@ Public Class ObjectSerializer
     ''' Nothing.
     ''' </summary>
     Public Shared Function Serialize(ByVal ObjectToSerialize As Object, ByVal rootname As String) As String
-        Dim xroot As New XmlRootAttribute(rootname)
         Dim objectType = ObjectToSerialize.GetType
-        Dim ser As New XmlSerializer(objectType, xroot)
+        Dim ser As XmlSerializer = GetSerializer(objectType, rootname, Nothing, False)
 
         Dim settings As XmlWriterSettings = New XmlWriterSettings
         settings.OmitXmlDeclaration = True
@@ -80,8 +103,7 @@ Public Class ObjectSerializer
     ''' </summary>
     Public Shared Function DeSerialize(ByVal type As Type, ByVal xmlString As String, ByVal rootname As String) As Object
         ' Get the needed serializer type
-        Dim xroot As New XmlRootAttribute(rootname)
-        Dim ser As New XmlSerializer(type, xroot)
+        Dim ser As XmlSerializer = GetSerializer(type, rootname, Nothing, False)
 
         ' We need a stream to read from...
         Dim s As New StringReader(xmlString)
@@ -107,9 +129,8 @@ Public Class ObjectSerializer
     ''' list must be passed when deserializing. The default namespace is empty.
     ''' </summary>
     Public Shared Function Serialize(ByVal ObjectToSerialize As Object, ByVal rootname As String, ByVal extraTypes() As Type) As String
-        Dim xroot As New XmlRootAttribute(rootname)
         Dim objectType = ObjectToSerialize.GetType
-        Dim ser As New XmlSerializer(objectType, New XmlAttributeOverrides, extraTypes, xroot, "")
+        Dim ser As XmlSerializer = GetSerializer(objectType, rootname, extraTypes, True)
 
         Dim settings As XmlWriterSettings = New XmlWriterSettings
         settings.OmitXmlDeclaration = True
@@ -129,8 +150,7 @@ Public Class ObjectSerializer
     ''' </summary>
     Public Shared Function DeSerialize(ByVal type As Type, ByVal xmlString As String, ByVal rootname As String, ByVal extraTypes() As Type) As Object
         ' Get the needed serializer type
-        Dim xroot As New XmlRootAttribute(rootname)
-        Dim ser As New XmlSerializer(type, New XmlAttributeOverrides, extraTypes, xroot, "")
+        Dim ser As XmlSerializer = GetSerializer(type, rootname, extraTypes, True)
 
         ' We need a stream to read from...
         Dim s As New StringReader(xmlString)

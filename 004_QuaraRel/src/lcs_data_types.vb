@@ -4,18 +4,30 @@ Imports System.Xml
 Imports System.Xml.Serialization
 
 Public Class ObjectSerializer
+    Private Shared ReadOnly serializerCache As New Dictionary(Of String, XmlSerializer)
+
+    Private Shared Function GetSerializer(ByVal type As Type, ByVal rootname As String) As XmlSerializer
+        Dim key As String = type.AssemblyQualifiedName & vbNullChar & rootname
+        SyncLock serializerCache
+            Dim ser As XmlSerializer = Nothing
+            If Not serializerCache.TryGetValue(key, ser) Then
+                ser = New XmlSerializer(type, New XmlRootAttribute(rootname))
+                serializerCache(key) = ser
+            End If
+            Return ser
+        End SyncLock
+    End Function
 
     ''' <summary>
     ''' Serializes an object.
     ''' </summary>
     Public Shared Function Serialize(ByVal ObjectToSerialize As Object, ByVal rootname As String) As String
         Dim nameSpaces As XmlSerializerNamespaces
-        Dim root As New XmlRootAttribute(rootname)
         Dim Result As String
         ' Uses the runtime type, so a derived instance is written with its own members; a
         ' Nothing argument throws here.
         Dim ObjectType As Type = ObjectToSerialize.[GetType]()
-        Dim xmlserial As New XmlSerializer(ObjectType, root)
+        Dim xmlserial As XmlSerializer = GetSerializer(ObjectType, rootname)
         Dim setting As New XmlWriterSettings()
         ' No XML declaration is written, so the text starts directly with the root element.
         setting.OmitXmlDeclaration = True
@@ -65,8 +77,7 @@ Public Class ObjectSerializer
     Public Shared Function DeSerialize(ByVal type As Type, ByVal xmlString As String, ByVal rootname As String) As Object
         ' The root name must equal the outermost element of xmlString exactly, case included;
         ' otherwise the result is Nothing.
-        Dim root As New XmlRootAttribute(rootname)
-        Dim xmlserial As New XmlSerializer(type, root)
+        Dim xmlserial As XmlSerializer = GetSerializer(type, rootname)
         Dim xmlTxtR As New StringReader(xmlString)
 
         Dim result As Object
