@@ -42,7 +42,7 @@ Public Class WebsiteDef
                                     .HtmlTitle = Me.HtmlTitle,
                                     .BrowserOptions = Me.BrowserOptions,
                                     .EditModeAllZones = Me.EditModeAllZones,
-                                    .EditModeZones = Me.EditModeZones,
+                                    .EditModeZones = If(Me.EditModeZones Is Nothing, Nothing, New List(Of String)(Me.EditModeZones)),
                                     .WebKitRotate90 = Me.WebKitRotate90,
                                     .HideCursor = Me.HideCursor,
                                     .HideScrollbars = Me.HideScrollbars,
