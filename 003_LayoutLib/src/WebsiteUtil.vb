@@ -199,8 +199,9 @@ Public Class WebsiteUtil
         sb.AppendLine("{")
 
         Dim first As Boolean = True
-        ' Entries are joined by "," and a line break. Keys and values are written as they are
-        ' inside single quotes. An empty list gives "{" and "}" on separate lines.
+        ' Entries are joined by "," and a line break. Keys and values are written inside single
+        ' quotes, with backslashes and apostrophes escaped. An empty list gives "{" and "}" on
+        ' separate lines.
         For Each kv As KeyValuePair(Of String, String) In ItemList
             If (first) Then
                 first = False
@@ -209,12 +210,17 @@ Public Class WebsiteUtil
             End If
             ' With a duplicate key, the later entry wins in the resulting object literal, which
             ' keeps the standard gradient over the prefixed one.
-            sb.AppendFormat("'{0}':'{1}'", kv.Key, kv.Value)
+            sb.AppendFormat("'{0}':'{1}'", JsQuoteEscape(kv.Key), JsQuoteEscape(kv.Value))
         Next
 
         sb.AppendLine("}")
 
         Return sb.ToString()
+    End Function
+
+    Private Shared Function JsQuoteEscape(ByVal s As String) As String
+        If s Is Nothing Then Return s
+        Return s.Replace("\", "\\").Replace("'", "\'")
     End Function
 
     Public Shared Function KVPListToCSS(ByVal ItemList As List(Of KeyValuePair(Of String, String))) As String
