@@ -169,12 +169,12 @@ Public Class LZMultiZone
     Private Function GeneratedStyles(ByVal websiteType As WebsiteCreator.WebSiteTypes, ByVal boptsMask As Integer, ByVal cc As CoordConvert, outputFilePrefix As String, ByVal EditMode As Boolean) As String
         Dim result As New StringBuilder("")
         result.AppendLine()
-        ' When text opacity is not ignored, the selector gets a trailing "1": for safe name X it
-        ' is div#X1 rather than div#X.
+        ' Whether or not text opacity is ignored, the selector for safe name X is div#X, the
+        ' id written in the HTML.
         If Me.IgnoreTextOpacity Then
             result.AppendLine(String.Format("div#{0}", WebsiteUtil.WebSafeName(Name)))
         Else
-            result.AppendLine(String.Format("div#{0}1", WebsiteUtil.WebSafeName(Name)))
+            result.AppendLine(String.Format("div#{0}", WebsiteUtil.WebSafeName(Name)))
         End If
         result.AppendLine("{")
         ' A background image takes precedence over a gradient, and a gradient over the plain
@@ -235,7 +235,7 @@ Public Class LZMultiZone
 
         ' Opacity is written only below 1.0, so the default of 1.0 adds no rule.
         If Me.Opacity < 1.0 Then
-            result.AppendLine(String.Format(" opacity: {0};", Me.Opacity))
+            result.AppendLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, " opacity: {0};", Me.Opacity))
         End If
 
         result.AppendLine("}")
