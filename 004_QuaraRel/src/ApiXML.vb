@@ -400,6 +400,7 @@ Public Class file_item_element
     End Sub
 
     Public Sub New(ByVal server_id As Integer, ByVal type As String, ByVal file As String, ByVal size As Long, ByVal path As String)
+        Me.path = path
         Me.server_id = server_id
         Me.type = type
         Me.file = file
@@ -407,6 +408,7 @@ Public Class file_item_element
     End Sub
 
     Public Sub New(ByVal findex As Integer, ByVal server_id As Integer, ByVal type As String, ByVal file As String, ByVal size As Long, ByVal path As String)
+        Me.path = path
         Me.findex = findex
         Me.server_id = server_id
         Me.type = type
@@ -415,6 +417,7 @@ Public Class file_item_element
     End Sub
 
     Public Sub New(ByVal findex As Integer, ByVal server_id As Integer, ByVal type As String, ByVal file As String, ByVal size As Long, ByVal path As String, ByVal md5 As String)
+        Me.path = path
         Me.findex = findex
         Me.server_id = server_id
         Me.type = type
@@ -424,6 +427,7 @@ Public Class file_item_element
     End Sub
 
     Public Sub New(ByVal findex As Integer, ByVal server_id As Integer, ByVal type As String, ByVal file As String, ByVal size As Long, ByVal path As String, ByVal md5 As String, ByVal eol As String, ByVal purge As Boolean)
+        Me.path = path
         Me.findex = findex
         Me.server_id = server_id
         Me.type = type
