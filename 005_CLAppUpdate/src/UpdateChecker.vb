@@ -47,6 +47,8 @@ Public Class UpdateChecker
             'Data returned from autoupdate.xml could have already been html-escaped for the "&" character
             'if so, run another replace to do just "&" character regardless if the string had html encoding
             xmlstring = xmlstring.Replace("&amp;", "&")
+            ' then every bare "&" is escaped again, leaving the other entities as they are
+            xmlstring = System.Text.RegularExpressions.Regex.Replace(xmlstring, "&(?!(?:amp|lt|gt|quot|apos|#[0-9]+|#x[0-9A-Fa-f]+);)", "&amp;")
             Dim ru As update = update.DeSerialize(xmlstring)
             If ru.ParseError Then
                 rslt.gotError = True
