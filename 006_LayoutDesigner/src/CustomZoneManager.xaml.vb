@@ -45,6 +45,7 @@ Class CustomZoneManager
             Return False
         End If
 
+        ZoneCollections.Add(CollectionName, czc)
         Return True
     End Function
 
@@ -56,16 +57,18 @@ Class CustomZoneManager
             Try
 
                 If IO.Directory.Exists(path) Then
-                    ' A non-recursive Directory.Delete throws if the folder still holds files.
-                    ' That lands in the catch and is reported as failure.
-                    IO.Directory.Delete(path)
+                    ' A recursive Directory.Delete removes the folder together with its files.
+                    ' Any exception lands in the catch and is reported as failure.
+                    IO.Directory.Delete(path, True)
                 End If
                 IO.File.Delete(String.Format("{0}.cl", IO.Path.Combine(MyCustomZonePath, czc.FolderName)))
             Catch ex As Exception
                 SuccessFlag = False
             End Try
-            ' The entry is dropped from the dictionary even when deleting the files failed.
-            ZoneCollections.Remove(CollectionName)
+            ' The entry is dropped from the dictionary only when deleting the files succeeded.
+            If SuccessFlag Then
+                ZoneCollections.Remove(CollectionName)
+            End If
             If SuccessFlag = False Then
                 errmsg = "error deleting collection"
                 Return False
