@@ -97,6 +97,7 @@ Public Class DesignerItem
     ''' </summary>
     Public Function GetChildCanvas(ByVal detach As Boolean) As DesignerCanvas
         Dim zoneBorder As Border = GetZoneBorder(Me)
+        If IsNothing(zoneBorder) Then Return Nothing
         Dim dc As DesignerCanvas = TryCast(zoneBorder.Child, DesignerCanvas)
         If detach AndAlso Not IsNothing(dc) Then
             zoneBorder.Child = Nothing

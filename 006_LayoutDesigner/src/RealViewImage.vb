@@ -44,17 +44,18 @@ Public Class RealViewImage
     ''' </summary>
     Private Shared Function BitmapFromSource(bitmapsource As BitmapSource) As System.Drawing.Bitmap
         Dim bitmap As System.Drawing.Bitmap
+        Dim ret As System.Drawing.Bitmap
         Using outStream As New MemoryStream()
             Dim enc As New BmpBitmapEncoder()
             enc.Frames.Add(BitmapFrame.Create(bitmapsource))
             enc.Save(outStream)
             bitmap = New System.Drawing.Bitmap(outStream)
-        End Using
 
-        ' A Bitmap built from a stream needs that stream for its whole life. This copy stays valid
-        ' after the stream is disposed.
-        Dim ret As New System.Drawing.Bitmap(bitmap)
-        bitmap.Dispose()
+            ' A Bitmap built from a stream needs that stream for its whole life. This copy stays valid
+            ' after the stream is disposed.
+            ret = New System.Drawing.Bitmap(bitmap)
+            bitmap.Dispose()
+        End Using
         Return ret
     End Function
 
@@ -93,10 +94,10 @@ Public Class RealViewImage
                 ' scale 1.5 gives 300 px and a factor of 1.5.
                 childBorder.LayoutTransform = New ScaleTransform(pixelWidth / di.Width, pixelHeight / di.Height)
             End If
+            Canvas.SetLeft(childBorder, 0)
+            Canvas.SetTop(childBorder, 0)
+            myCanvas.Children.Add(childBorder)
         End If
-        Canvas.SetLeft(childBorder, 0)
-        Canvas.SetTop(childBorder, 0)
-        myCanvas.Children.Add(childBorder)
 
         ' This canvas is never shown, so layout must run by hand before rendering. Otherwise
         ' RenderTargetBitmap draws nothing sized.
@@ -140,6 +141,7 @@ Public Class RealViewImage
             Dim transform As Transform = surface.LayoutTransform
             'reset current transform (in case it is scaled or rotated)
             surface.LayoutTransform = Nothing
+            Try
             'Get the size of canvas
             Dim size As New Size(surface.Width, surface.Height)
             'Measure and arrange the surface
@@ -157,8 +159,10 @@ Public Class RealViewImage
                 'save the image into the filestream
                 encoder.Save(outStream)
             End Using
+            Finally
             'Restore previously saved layout
             surface.LayoutTransform = transform
+            End Try
         End If
     End Sub
 
@@ -186,11 +190,11 @@ Public Class RealViewImage
                 childBorder.Width = di.Width
                 childBorder.Height = di.Height
                 childBorder.Opacity = di.ZoneOpacity
+                Canvas.SetLeft(childBorder, Canvas.GetLeft(di) + offsetX)
+                Canvas.SetTop(childBorder, Canvas.GetTop(di) + offsetY)
+                ' The parent's border is added before its children, so the children draw above it.
+                mainCanvas.Children.Add(childBorder)
             End If
-            Canvas.SetLeft(childBorder, Canvas.GetLeft(di) + offsetX)
-            Canvas.SetTop(childBorder, Canvas.GetTop(di) + offsetY)
-            ' The parent's border is added before its children, so the children draw above it.
-            mainCanvas.Children.Add(childBorder)
 
             ' Group items are skipped. Ascending ZIndex order means higher ZIndex items are added
             ' later and draw on top.
@@ -210,10 +214,10 @@ Public Class RealViewImage
                 childBorder.Width = di.Width
                 childBorder.Height = di.Height
                 childBorder.Opacity = di.ZoneOpacity
+                Canvas.SetLeft(childBorder, Canvas.GetLeft(di) + offsetX)
+                Canvas.SetTop(childBorder, Canvas.GetTop(di) + offsetY)
+                mainCanvas.Children.Add(childBorder)
             End If
-            Canvas.SetLeft(childBorder, Canvas.GetLeft(di) + offsetX)
-            Canvas.SetTop(childBorder, Canvas.GetTop(di) + offsetY)
-            mainCanvas.Children.Add(childBorder)
         End If
     End Sub
 
@@ -356,10 +360,10 @@ Public Class RealViewImage
                 childBorder.Width = di.Width
                 childBorder.Height = di.Height
                 childBorder.Opacity = di.ZoneOpacity
+                Canvas.SetLeft(childBorder, Canvas.GetLeft(di))
+                Canvas.SetTop(childBorder, Canvas.GetTop(di))
+                newCanvas.Children.Add(childBorder)
             End If
-            Canvas.SetLeft(childBorder, Canvas.GetLeft(di))
-            Canvas.SetTop(childBorder, Canvas.GetTop(di))
-            newCanvas.Children.Add(childBorder)
 
         Next
 
@@ -375,10 +379,10 @@ Public Class RealViewImage
                     childBorder.Width = di.Width
                     childBorder.Height = di.Height
                     childBorder.Opacity = di.ZoneOpacity
+                    Canvas.SetLeft(childBorder, Canvas.GetLeft(di))
+                    Canvas.SetTop(childBorder, Canvas.GetTop(di))
+                    newCanvas.Children.Add(childBorder)
                 End If
-                Canvas.SetLeft(childBorder, Canvas.GetLeft(di))
-                Canvas.SetTop(childBorder, Canvas.GetTop(di))
-                newCanvas.Children.Add(childBorder)
             Next
         End If
 
