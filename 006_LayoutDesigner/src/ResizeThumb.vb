@@ -169,7 +169,7 @@ Public Class ResizeThumb
                 ' Snaps the new left edge to the grid and widens by the distance moved, keeping
                 ' the right edge fixed. Example: left 47, width 100, scale 1.1, grid 10: 37 rounds
                 ' to 40, width becomes 107, and the right edge stays at 147.
-                Dim changedX As Double = Math.Round((tbLeft - widthChangeTB) / CF.GridHeight) * CF.GridHeight
+                Dim changedX As Double = Math.Round((tbLeft - widthChangeTB) / CF.GridWidth) * CF.GridWidth
 
                 Canvas.SetLeft(item, changedX)
                 .Width += tbLeft - changedX
@@ -291,8 +291,8 @@ Public Class ResizeThumb
             Dim itmRight As Double = itemLeft + item.Width
             Dim itmBottom As Double = itemTop + item.Height
 
-            maxRight = If(Double.IsNaN(itmRight), 0.0, Math.Max(itmRight, maxRight))
-            maxBottom = If(Double.IsNaN(itmBottom), 0.0, Math.Max(itmBottom, maxBottom))
+            maxRight = If(Double.IsNaN(itmRight), maxRight, Math.Max(itmRight, maxRight))
+            maxBottom = If(Double.IsNaN(itmBottom), maxBottom, Math.Max(itmBottom, maxBottom))
         Next
     End Sub
 
