@@ -133,7 +133,7 @@ Public Class ZPButton
         _dlg.PlayerCommandStencils.Add(New CommandStencil("Mute", "Mute", Colors.White, Colors.Blue, ZPButton.Templates.SIMPLE_ACTION))
 
         _dlg.PlayerCommandStencils.Add(New CommandStencil("Pause", "Pause", Colors.White, Colors.Blue, ZPButton.Templates.SIMPLE_ACTION))
-        _dlg.PlayerCommandStencils.Add(New CommandStencil("Play Audio", "Play Video", Colors.White, Colors.Blue, ZPButton.Templates.PLAY_ITEM_ACTION))
+        _dlg.PlayerCommandStencils.Add(New CommandStencil("Play Audio", "Play Audio", Colors.White, Colors.Blue, ZPButton.Templates.PLAY_ITEM_ACTION))
 
         'Sort the palette commands
         _dlg.PlayerCommandStencils = New ObservableCollection(Of CommandStencil)(_dlg.PlayerCommandStencils.OrderBy(Function(cs) cs.Name))
