@@ -63,7 +63,8 @@ Public Class JobsHTests
         Directory.CreateDirectory(mediaDir)
         Dim rnd As New Random(7)
         For Each v In Videos
-            Dim data(200000 - 1) As Byte
+            ' 10240 * 20 + 1 bytes: copied 10 KB at a time, the last pass holds one byte
+            Dim data(10240 * 20) As Byte
             rnd.NextBytes(data)
             File.WriteAllBytes(Path.Combine(mediaDir, v), data)
         Next
@@ -311,6 +312,29 @@ Public Class JobsHTests
                                                   End Function)
         StringAssert.Contains("ERROR: Operation canceled", log)
         Assert.IsFalse(File.Exists(Path.Combine(storage2, "HDD", "browser", "Lobby_layout.html")))
+    End Sub
+
+    ' H1: when the playlist chosen on the Player Control tab is deleted and one playlist is
+    ' left, the tab shows that one.
+    <Test>
+    Public Sub DeletedChosenPlaylistGivesWayToTheOnlyOneLeft()
+        Dim panel = PlayerPanel
+        ProgramHost.Ui(Sub()
+                           Dim t As DTPlaylistInfo = ProgramHost.MainForm.DataManager.DataTablePlaylistInfo
+                           Dim pr As DataRow = t.Table.NewRow()
+                           pr(DTPlaylistInfo.cIndex.playlist_name) = "Spare"
+                           pr(DTPlaylistInfo.cIndex.description) = ""
+                           pr(DTPlaylistInfo.cIndex.media_playlist) = New PlayListObj("Spare", New List(Of PlaylistItem)).Serialize()
+                           t.Table.Rows.Add(pr)
+                           Assert.IsTrue(t.ApplyChangesToDB(""))
+                           panel.PlaylistInfoTableChanged()
+                           panel.cboxPlaylist.SelectedItem = "Spare"
+                           t.Table.Rows.Find("Spare").Delete()
+                           Assert.IsTrue(t.ApplyChangesToDB(""))
+                           ' what the playlist panel raises once it has deleted a playlist
+                           panel.PlaylistInfoTableChanged()
+                       End Sub)
+        Assert.AreEqual(PLAYLIST, ProgramHost.Ui(Function() panel.cboxPlaylist.Text))
     End Sub
 
     ' H2: Stop on a playing player stops it; the idle loop then shows it without video.
