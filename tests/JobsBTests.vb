@@ -149,7 +149,8 @@ Public Class JobsBTests
         Assert.IsFalse(Listed().Exists(Function(o) Not o.IsGroup AndAlso o.GroupName = "B6 group"))
     End Sub
 
-    ' B7: Add Player(s) to Group with a new name makes the group and puts the selected players in it.
+    ' B7: Add Player(s) to Group with a new name makes the group and puts the selected players in
+    ' it; a player then selected under both is one selected player.
     <Test>
     Public Sub B7_AddPlayersToGroupMakesTheGroupAndItsMembers()
         Dim a As String = NewPlayer("0200:7f00:0207", "127.0.2.7")
@@ -160,6 +161,9 @@ Public Class JobsBTests
         Assert.IsNotNull(members.Rows.Find(New String() {"B7 group", a}))
         Assert.IsNotNull(members.Rows.Find(New String() {"B7 group", b}))
         Assert.AreEqual(2, Listed().Where(Function(o) Not o.IsGroup AndAlso o.GroupName = "B7 group").Count())
+        SelectRows("B7 group", a)
+        ProgramHost.Ui(Sub() Table().PlayerDataGridView1.Rows.Cast(Of DataGridViewRow).Where(Function(r) CType(r.DataBoundItem, PlayerDGVObj).ID = a).ToList().ForEach(Sub(r) r.Selected = True))
+        Assert.AreEqual({a}, ProgramHost.Ui(Function() Table().GetSelectedPlayers().Select(Function(p) p.MACAddress).ToArray()))
     End Sub
 
     ' B8: Remove From Group takes a grouped player out of the group and keeps the player.
