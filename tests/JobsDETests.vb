@@ -243,7 +243,8 @@ Public Class JobsDETests
         Assert.AreEqual("N", PlChanged("020012700E3"))
     End Sub
 
-    ' E4: the delete icon asks, and Yes deletes the playlist and flags the player that last loaded it.
+    ' E4: the delete icon asks, and Yes deletes the playlist and flags the player that last loaded it,
+    ' in the database too.
     <Test>
     Public Sub DeletedPlaylistFlagsItsPlayers()
         AddPlaylistInUse("Night", "020012700E4")
@@ -252,6 +253,7 @@ Public Class JobsDETests
         StringAssert.StartsWith("Are you sure", ProgramHost.AnswerMessageBox(DialogResult.Yes))
         Assert.IsTrue(WaitFor(Function() DbRow("tbl_playlist_info", "Night") Is Nothing))
         Assert.AreEqual("Y", PlChanged("020012700E4"))
+        Assert.AreEqual("Y", CStr(DbRow("tbl_player_info", "020012700E4")("pl_changed")))
     End Sub
 
 End Class
