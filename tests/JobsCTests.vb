@@ -119,7 +119,8 @@ Public Class JobsCTests
     End Sub
 
     ' C1: a batch with a name holding "&" is refused whole; the video then goes in with its size,
-    ' length and a thumbnail, and adding it again asks before it is overwritten.
+    ' length and a thumbnail, and adding it again asks before it is overwritten, also when its
+    ' row has no preview id.
     <Test>
     Public Sub C1_AddVideos()
         Dim video As String = MakeVideo("lobby.mp4")
@@ -150,6 +151,18 @@ Public Class JobsCTests
         Dim secondPreview As String = CStr(DbRow(New DTMedia(Db()), "lobby.mp4")(DTMedia.cIndex.preview_id))
         Assert.AreNotEqual(firstPreview, secondPreview)
         Assert.IsTrue(File.Exists(PreviewFile(secondPreview)))
+
+        ' a row without a preview id is overwritten too
+        ProgramHost.Ui(Sub()
+                           Dim t As DTMedia = ProgramHost.MainForm.DataManager.DataTableMedia
+                           t.Table.Rows.Find("lobby.mp4")(DTMedia.cIndex.preview_id) = DBNull.Value
+                           Assert.IsTrue(t.ApplyChangesToDB(""))
+                       End Sub)
+        AddFiles(panel, video)
+        ask = ProgramHost.WaitForForm(Of DialogAskOverwrite)()
+        ask.Invoke(Sub() ask.btnYes.PerformClick())
+        WaitForBatch()
+        StringAssert.StartsWith("pv", CStr(DbRow(New DTMedia(Db()), "lobby.mp4")(DTMedia.cIndex.preview_id)))
     End Sub
 
     ' C2: a double-click on the thumbnail opens the preview picker; a frame chosen from the
