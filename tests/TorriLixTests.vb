@@ -153,6 +153,7 @@ Public Class TorriLixTests
         Dim a As DataRow = media.Table.Select("file_name = 'a.mp4'")(0)
         media.SetData(a, "preview_enable", "Y"c)
         media.SetData(a, "description", "edited")
+        media.SetData(a, "file_path", DBNull.Value)
         media.Table.Select("file_name = 'b.jpg'")(0).Delete()
         Assert.IsTrue(media.ApplyChangesToDB(err), err)
 
@@ -161,6 +162,7 @@ Public Class TorriLixTests
         Assert.AreEqual(1, reloaded.Table.Rows.Count)
         Assert.AreEqual("edited", reloaded.GetData(reloaded.Table.Rows(0), "description", ""))
         Assert.AreEqual("Y"c, reloaded.GetData(reloaded.Table.Rows(0), "preview_enable", "N"c))
+        Assert.IsTrue(IsDBNull(reloaded.Table.Rows(0)("file_path")))
 
         reloaded.ReadOnlyTable = True
         reloaded.SetData(reloaded.Table.Rows(0), "description", "not saved")
