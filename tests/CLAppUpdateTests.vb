@@ -44,6 +44,15 @@ Public Class CLAppUpdateTests
         Assert.AreEqual("7.2.0.5", r.updateObj.update_version)
     End Sub
 
+    ' An installer URL whose "&" the server escaped reads back with a bare "&"; other entities keep their meaning.
+    <Test>
+    Public Sub EscapedAmpersandsAndEntitiesReadBack()
+        Dim r = CheckAgainst(200, "<?xml version=""1.0"" encoding=""utf-8""?><update><update_available>true</update_available><update_version>7.2.0.5</update_version><installer>http://h/s.exe?a=1&amp;b=2</installer><description>a &lt; b</description></update>")
+        Assert.IsFalse(r.gotError, r.errmsg)
+        Assert.AreEqual("http://h/s.exe?a=1&b=2", r.updateObj.installer)
+        Assert.AreEqual("a < b", r.updateObj.description)
+    End Sub
+
     <Test>
     Public Sub MissingUpdateFileGivesAnError()
         Dim r = CheckAgainst(404, "")
