@@ -48,11 +48,13 @@ Public Class LayoutLibTests
         Next
         Dim btnBack = back.LayoutZones.OfType(Of LZButton)().Single()
         Assert.AreEqual("  location.href='next.html';", btnBack.ActionList(0).CreateOnClickCode())
+        Assert.AreEqual("  alert('Bob\'s\nx');", New LCAAlertBox With {.Message = "Bob's" & vbLf & "x"}.CreateOnClickCode())
         Assert.IsInstanceOf(Of LCAZoneSetChange)(btnBack.ActionList(1))
     End Sub
 
     ' 002's preview rescales a layout to another screen: positions and sizes follow each axis,
-    ' fonts follow the height, borders the average of both, and padding per side.
+    ' fonts follow the height, borders the average of both, and padding per side; a formatted
+    ' text zone with no text scales too.
     <Test>
     Public Sub ResetZoneDimensionsMovesAndScalesZones()
         Dim lc As New LayoutCanvas With {.CanvasWidth = 1280, .CanvasHeight = 720}
@@ -60,6 +62,8 @@ Public Class LayoutLibTests
                                     .TextPadding = New LayoutPadding(10)}
         txt.TextProperties.FontSize = 30
         lc.LayoutZones.Add(txt)
+        Dim ft As New LZFormattedText With {.Width = 400}
+        lc.LayoutZones.Add(ft)
 
         lc.ResetZoneDimensions(1920, 360)
 
@@ -68,6 +72,7 @@ Public Class LayoutLibTests
         Assert.AreEqual(15, txt.TextProperties.FontSize)
         Assert.AreEqual(4, txt.BorderSize)
         Assert.AreEqual({15, 5, 15, 5, -1}, {txt.TextPadding.Left, txt.TextPadding.Top, txt.TextPadding.Right, txt.TextPadding.Bottom, txt.TextPadding.All})
+        Assert.AreEqual(600, ft.Width)
     End Sub
 
     ' The designer's edge snapping: edges within the tolerance of the canvas edge or of a
@@ -207,6 +212,26 @@ Public Class LayoutLibTests
         StringAssert.Contains("_cs_clocks.push(_clock_ClockA);", html)
         StringAssert.Contains("_cs_clocks.push(_clock_ClockB);", html)
         Assert.IsTrue(IO.File.Exists(IO.Path.Combine(tempDir, "jquery.cycle.all.js")))
+    End Sub
+
+    ' Under a comma-decimal culture the page still writes CSS numbers with a point.
+    <Test>
+    Public Sub OpacityIsWrittenWithAPointUnderAnyCulture()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim lc As New LayoutCanvas
+            lc.LayoutZones.Add(New LZText With {.Name = "Faded", .Width = 100, .Height = 100, .Opacity = 0.5})
+            Dim errmsg As String = ""
+
+            Assert.IsTrue(New WebsiteCreator().GenerateWebSite(lc, New WebsiteDef With {.baseName = "p"}, tempDir, errmsg), errmsg)
+
+            Dim html As String = IO.File.ReadAllText(IO.Path.Combine(tempDir, "p.html"))
+            StringAssert.Contains("opacity: 0.5;", html)
+            StringAssert.DoesNotContain("0,5", html)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     ' A zone whose image file is gone: no page, False and a message naming the file.
