@@ -156,6 +156,21 @@ Public Class JobsJTests
         End Try
     End Sub
 
+    ' J2: an update file that is not on the server is reported as an error.
+    <Test>
+    Public Sub UpdatePlayerFirmwareReportsAMissingUpdateFile()
+        QSPro7X_LD.My.MySettings.Default.FirmwareUpdateFile = updateBase & "mp7XXupdate/Missing.xml"
+        SelectPlayer()
+        ProgramHost.Post(Sub() ProgramHost.MainForm.UpdatePlayerFirmwareToolStripMenuItem.PerformClick())
+        Dim dlg As DialogUpdateManager = ProgramHost.WaitForForm(Of DialogUpdateManager)()
+        Try
+            Assert.IsTrue(WaitFor(Function() dlg.tbMessage.Text.Contains("ERROR:"), 30), ProgramHost.Ui(Function() dlg.tbMessage.Text))
+        Finally
+            WaitFor(Function() dlg.btnExit.Enabled, 30)
+            ProgramHost.Ui(Sub() dlg.btnExit.PerformClick())
+        End Try
+    End Sub
+
     ' J3: a .tgz package chosen with Browse is served to the player, which fetches it; Get Version
     ' then names it, and Erase Application removes it again.
     <Test>
