@@ -305,11 +305,11 @@ Partial Public Class TNETLoader
             Dim sPlayList As String = MakeTNETPlayList(p.PlayList, 0, 0, 100, 100, param.bDoNotLoop, "")
 
             'check that existing files are up to date
-            Dim bexist As Boolean = False
-            ' bexist ends True when the file must be sent. A player file matches only with the
+            Dim bMustSend As Boolean = False
+            ' bMustSend ends True when the file must be sent. A player file matches only with the
             ' same name, the same type tag and the same size.
             For Each sfile As PlayerMP7XX.SmartFileItem In serverFileList.List
-                bexist = True
+                bMustSend = True
                 For Each efile As PlayerMP7XX.SmartFileItem In sexistingList.List
                     If sfile.Name = efile.Name Then
                         'Check sizes
@@ -317,7 +317,7 @@ Partial Public Class TNETLoader
                         Dim efileType As Integer = efile.Tag
                         If sfileType = efileType Then
                             If sfile.Size = efile.Size Then
-                                ' Exit For here leaves bexist True, so html files are always sent
+                                ' Exit For here leaves bMustSend True, so html files are always sent
                                 ' again even when they match.
                                 If System.IO.Path.GetExtension(sfile.Name) = ".html" Then
                                     'if a file of same name and size is found, and its an html file, assume its a fresh version is on disk
@@ -326,13 +326,13 @@ Partial Public Class TNETLoader
                                     Exit For
                                 End If
                                 'files are same size
-                                bexist = False
+                                bMustSend = False
                                 Exit For
                             End If
                         End If
                     End If
                 Next
-                If bexist Then
+                If bMustSend Then
                     'not on player or wrong size or wrong file type
                     downloadList.Add(sfile)
                 End If
