@@ -94,7 +94,7 @@ Public Class DialogSchedulePublish
             End If
 
         End If
-        If idx >= 0 Then Me.cboxSchedule.SelectedIndex = CInt(idx)
+        If idx >= 0 Then Me.cboxSchedule.SelectedIndex = idx
 
 
     End Sub

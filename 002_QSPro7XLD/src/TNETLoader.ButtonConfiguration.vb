@@ -16,7 +16,7 @@ Partial Public Class TNETLoader
     ''' next player, while a cancel ends the whole run without the summary.
     ''' </summary>
     Private Sub run_load_button_configuration(ByVal obj As args_load_button_configuration)
-        Dim args As args_load_button_configuration = CType(obj, args_load_button_configuration)
+        Dim args As args_load_button_configuration = obj
 
         Dim players As List(Of PlayerObj) = args.players
 

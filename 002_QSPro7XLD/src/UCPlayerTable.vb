@@ -494,7 +494,7 @@ Public Class UCPlayerTable
         If dgv.Columns(e.ColumnIndex).Name.Equals("StatusImage") Then
 
             Dim r As DataGridViewRow = dgv.Rows(e.RowIndex)
-            Dim imgIndex As Integer = CInt(-1)
+            Dim imgIndex As Integer = -1
             Integer.TryParse(CStr(r.Cells(ColumnIndex.PLAYER_STATUS_INDEX).Value), imgIndex)
 
             If imgIndex >= 0 Then
