@@ -441,7 +441,7 @@ Public Class ButtonUtil
                             If ScreenSurfaceDuration > 0 Then
                                 tnet_string += String.Format("ENTRY1 = BROWSER, {0}, duration={1}{2}" & vbCrLf, name_html_layer, ScreenSurfaceDuration, vbCrLf)
                             Else
-                                tnet_string += String.Format("ENTRY1 = BROWSER, {0}, duration={1}{2}", name_html_layer, "99999999", vbCrLf)
+                                tnet_string += String.Format("ENTRY1 = BROWSER, {0}, duration={1}{2}", name_html_layer, TNETLoader.BROWSER_FOREVER_DURATION, vbCrLf)
                             End If
                             ' This file is named after the button or loop playlist, and a
                             ' pl_config entry with the same name written later would overwrite it.

@@ -395,7 +395,7 @@ Public Class DialogCE7XXApps
         Dim dxcr As New DoXMCommandResult()
         dxcr.UserCallBack = args.UserCallBack
         dxcr.UserData = args.UserData
-        If (PlayerMP7XX.XAPPManagerComm.SendCommand(args.ip, args.xmCommand, resultMessage, errorMessage, 12889) = False) Then
+        If (PlayerMP7XX.XAPPManagerComm.SendCommand(args.ip, args.xmCommand, resultMessage, errorMessage, MP700DEF.XMPORT) = False) Then
             dxcr.GotError = True
             dxcr.errorMessage = String.Format("Communication error! {0}", errorMessage)
         Else

@@ -273,7 +273,7 @@ Public Class DialogFileUploader
         Dim r As New DoXMCommandResult
         r.UserCallBack = cmdArgs.UserCallBack
         r.UserData = cmdArgs.UserData
-        If XAPPManagerComm.SendCommand(cmdArgs.ip, cmdArgs.xmCommand, resultMessage, errorMessage, 12889) = False Then
+        If XAPPManagerComm.SendCommand(cmdArgs.ip, cmdArgs.xmCommand, resultMessage, errorMessage, MP700DEF.XMPORT) = False Then
             r.GotError = True
             r.errorMessage = String.Format("Communication error! {0}", errorMessage)
             e.Result = r

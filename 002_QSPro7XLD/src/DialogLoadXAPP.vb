@@ -420,7 +420,7 @@ Public Class DialogLoadXAPP
         Dim port As Integer = 0
 
         args.Command = "xmCommand:GET_XAPP_VERSION"
-        args.port = 12889
+        args.port = MP700DEF.XMPORT
         ' The args are also stored in the user data so a failure can be matched to the version
         ' request.
         Main.MP400ACommander.Command(cmd, ip, port, args, New MP400AUserData("", ip, port, args), New MP400ACommander.StatusCallBack(AddressOf CB_run_download), True)

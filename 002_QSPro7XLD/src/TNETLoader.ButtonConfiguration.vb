@@ -720,7 +720,7 @@ NEXT_FILE:
                             xmFileCommand = String.Format("xmCommand:LOAD_FILE(SD,{0})", httpFileName)
                         End If
 
-                        If PlayerMP7XX.XAPPManagerComm.SendCommand(sPlayer.IPAddress, xmFileCommand, strTransfer, fileTransfer, 12889) = False Then
+                        If PlayerMP7XX.XAPPManagerComm.SendCommand(sPlayer.IPAddress, xmFileCommand, strTransfer, fileTransfer, MP700DEF.XMPORT) = False Then
                             RaiseTLErrorEvent(sPlayer, "ERROR: Failed to set system command", errorList)
                             GoTo NEXT_CONFIG_FILE
                         End If
@@ -764,7 +764,7 @@ NEXT_CONFIG_FILE:
 
             ' LOAD_CONFIG is sent whichever transfer path ran. It is also sent when no files were
             ' needed and after individual file failures, which stay in errorList.
-            If PlayerMP7XX.XAPPManagerComm.SendCommand(sPlayer.IPAddress, "xmCommand:LOAD_CONFIG", actionStatus, fileTransfer, 12889) = False Then
+            If PlayerMP7XX.XAPPManagerComm.SendCommand(sPlayer.IPAddress, "xmCommand:LOAD_CONFIG", actionStatus, fileTransfer, MP700DEF.XMPORT) = False Then
                 RaiseTLErrorEvent(sPlayer, "ERROR: Failed to set system command to load the configuration", errorList)
                 Continue For
             End If

@@ -782,12 +782,12 @@ Partial Public Class TNETLoader
                 Dim nm As String = LayoutLib.WebsiteUtil.WebSafeName(p.Template.CanvasName)
 
                 If bUseHDD Then
-                    If Not PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:START(HDD,Html," + nm + ".html)", resp, strLayoutName, 12889) Then
+                    If Not PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:START(HDD,Html," + nm + ".html)", resp, strLayoutName, MP700DEF.XMPORT) Then
                         RaiseTLErrorEvent(p, "ERROR: Failed to start layout due to communication error", errorList)
                         Continue For
                     End If
                 Else
-                    If Not PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:START(SD,Html," + nm + ".html)", resp, strLayoutName, 12889) Then
+                    If Not PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:START(SD,Html," + nm + ".html)", resp, strLayoutName, MP700DEF.XMPORT) Then
                         RaiseTLErrorEvent(p, "ERROR: Failed to start layout due to communication error", errorList)
                         Continue For
                     End If
@@ -807,12 +807,12 @@ Partial Public Class TNETLoader
                 ' stores it as "h4". The START command must use the name that was actually stored.
                 If UseSendFile Then pl_name = p.PlayList.PlayListName
                 If bUseHDD Then
-                    If Not PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:START(HDD,Playlist," + pl_name + ")", resp, strLayoutName, 12889) Then
+                    If Not PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:START(HDD,Playlist," + pl_name + ")", resp, strLayoutName, MP700DEF.XMPORT) Then
                         RaiseTLErrorEvent(p, "ERROR: Failed to start playlist due to communication error", errorList)
                         Continue For
                     End If
                 Else
-                    If Not PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:START(SD,Playlist," + pl_name + ")", resp, strLayoutName, 12889) Then
+                    If Not PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:START(SD,Playlist," + pl_name + ")", resp, strLayoutName, MP700DEF.XMPORT) Then
                         RaiseTLErrorEvent(p, "ERROR: Failed to start playlist due to communication error", errorList)
                         Continue For
                     End If

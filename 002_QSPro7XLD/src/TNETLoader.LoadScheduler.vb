@@ -621,7 +621,7 @@ Partial Public Class TNETLoader
 
                         ' A failed config load is recorded, but LOAD_CONFIG is still sent to the
                         ' player afterwards.
-                        If XAPPManagerComm.SendCommand(player.IPAddress, cmd, result_config_file, result, 12889) = False Then
+                        If XAPPManagerComm.SendCommand(player.IPAddress, cmd, result_config_file, result, MP700DEF.XMPORT) = False Then
                             RaiseTLErrorEvent(player, "ERROR: Failed to set system command", errorList)
                         ElseIf WaitTransferXMLoadFile(player, result) = True Then
                             RaiseTLEvent(TNETLoader.TLEventType.ETMessage, player, "Download complete for " + smart_obj.Name, Nothing)
@@ -649,7 +649,7 @@ Partial Public Class TNETLoader
             Dim result_player As String = ""
 
             ' LOAD_CONFIG is sent on both upload paths, even when nothing needed uploading.
-            If XAPPManagerComm.SendCommand(player.IPAddress, "xmCommand:LOAD_CONFIG", result_player, result, 12889) = False Then
+            If XAPPManagerComm.SendCommand(player.IPAddress, "xmCommand:LOAD_CONFIG", result_player, result, MP700DEF.XMPORT) = False Then
                 RaiseTLErrorEvent(player, "ERROR: Failed to set system command to load the configuration", errorList)
             Else
                 'play list is loaded, but may not be playing

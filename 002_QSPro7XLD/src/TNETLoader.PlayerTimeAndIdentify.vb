@@ -123,7 +123,7 @@ Partial Public Class TNETLoader
       End Try
       ' Returns False only when the command exchange itself fails; the player's reported state
       ' comes back in xappStatus.
-      If XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:XAPP_LOAD_STATUS", xappStatus, returnInfo, 12889) Then
+      If XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:XAPP_LOAD_STATUS", xappStatus, returnInfo, MP700DEF.XMPORT) Then
         Select Case xappStatus
           ' Not final: polling continues, and this message stays in err if the retries run out.
           Case "INACTIVE"

@@ -469,7 +469,7 @@ Partial Public Class TNETLoader
 
         Dim remoteXappFile As String = URL + "/" + infile
         Dim args As String = String.Format("xmCommand:LOAD_XAPP({0})", remoteXappFile)
-        Dim RetVal As Boolean = XAPPManagerComm.SendCommand(p.IPAddress, args, XAPPFileName, outfile, 12889)
+        Dim RetVal As Boolean = XAPPManagerComm.SendCommand(p.IPAddress, args, XAPPFileName, outfile, MP700DEF.XMPORT)
         If (RetVal = False) Then
             RaiseTLEvent(TLEventType.ETError, p, "ERROR: Failed to set system command" + vbNewLine, Nothing)
             errors = 1
@@ -527,7 +527,7 @@ Partial Public Class TNETLoader
         Dim XAPPFileName As String = ""
         Dim outfile As String = ""
         Dim args As String = "xmCommand:ERASE_XAPP"
-        Dim RetVal As Boolean = XAPPManagerComm.SendCommand(p.IPAddress, args, XAPPFileName, outfile, 12889)
+        Dim RetVal As Boolean = XAPPManagerComm.SendCommand(p.IPAddress, args, XAPPFileName, outfile, MP700DEF.XMPORT)
         If (RetVal = False) Then
             RaiseTLEvent(TLEventType.ETError, p, "ERROR: Failed to set system command" + vbNewLine, Nothing)
             errors = 1

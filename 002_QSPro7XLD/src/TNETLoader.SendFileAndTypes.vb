@@ -115,7 +115,7 @@ Partial Public Class TNETLoader
         Dim ok As Boolean = True
         Dim commErr As String = ""
         Dim response As String = ""
-        If PlayerMP7XX.XAPPManagerComm.SendCommand(ip, "xmCommand:GET_STORAGE_DEVICES", response, commErr, 12889) Then
+        If PlayerMP7XX.XAPPManagerComm.SendCommand(ip, "xmCommand:GET_STORAGE_DEVICES", response, commErr, MP700DEF.XMPORT) Then
             ' sd is written through its fields, so the caller must pass an existing instance. A
             ' Nothing sd throws NullReferenceException once a valid reply arrives.
             Dim parts As String() = response.Split(New Char() {","c})
@@ -260,12 +260,12 @@ Partial Public Class TNETLoader
             If useHDD Then
                 ' Continue For skips the reply check below, because response holds no player
                 ' answer when the send itself failed.
-                If Not PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, String.Format("xmCommand:START(HDD,Playlist,{0})", playListName), response, errMsg, 12889) Then
+                If Not PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, String.Format("xmCommand:START(HDD,Playlist,{0})", playListName), response, errMsg, MP700DEF.XMPORT) Then
                     RaiseTLErrorEvent(p, "ERROR: Failed to start playlist due to communication error", errors)
                     Continue For
                 End If
             Else
-                If Not PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, String.Format("xmCommand:START(SD,Playlist,{0})", playListName), response, errMsg, 12889) Then
+                If Not PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, String.Format("xmCommand:START(SD,Playlist,{0})", playListName), response, errMsg, MP700DEF.XMPORT) Then
                     RaiseTLErrorEvent(p, "ERROR: Failed to start playlist due to communication error", errors)
                     Continue For
                 End If

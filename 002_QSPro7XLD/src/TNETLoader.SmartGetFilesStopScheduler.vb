@@ -446,7 +446,7 @@ Partial Public Class TNETLoader
 
     Private Function StopAll(ByVal p As PlayerObj, ByRef ErrMsg As String) As Boolean
         Dim response As String = ""
-        If Not (PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:STOP_ALL", response, ErrMsg, 12889)) OrElse response <> "OK" Then
+        If Not (PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:STOP_ALL", response, ErrMsg, MP700DEF.XMPORT)) OrElse response <> "OK" Then
             ErrMsg = "error stopping playback"
             Return False
         End If
@@ -471,10 +471,10 @@ Partial Public Class TNETLoader
 
         ' first delete mp7xx.conf
         If UseHDD Then
-            r = PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:DELETE_FILE(HDD,mp7xx.conf)", response, ErrMsg, 12889)
+            r = PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:DELETE_FILE(HDD,mp7xx.conf)", response, ErrMsg, MP700DEF.XMPORT)
 
         Else
-            r = PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:DELETE_FILE(SD,mp7xx.conf)", response, ErrMsg, 12889)
+            r = PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:DELETE_FILE(SD,mp7xx.conf)", response, ErrMsg, MP700DEF.XMPORT)
         End If
         If Not (r) OrElse response <> "OK" Then
             ErrMsg = "error deleting config file"
@@ -483,7 +483,7 @@ Partial Public Class TNETLoader
 
 
         ' then stop
-        r = PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:STOP_ALL", response, ErrMsg, 12889)
+        r = PlayerMP7XX.XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:STOP_ALL", response, ErrMsg, MP700DEF.XMPORT)
         If Not (r) OrElse response <> "OK" Then
             ErrMsg = "error stopping playback"
             Return False

@@ -19,7 +19,7 @@ Partial Public Class TNETLoader
             Catch ex As Threading.ThreadInterruptedException
             Catch ex As Exception
             End Try
-            If XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:LOAD_FILE_STATUS", stStatus, errmsg, 12889) Then
+            If XAPPManagerComm.SendCommand(p.IPAddress, "xmCommand:LOAD_FILE_STATUS", stStatus, errmsg, MP700DEF.XMPORT) Then
                 Select Case stStatus
                     Case "INACTIVE"
                         err = "File download never started"
@@ -121,7 +121,7 @@ Partial Public Class TNETLoader
         Dim nVersion As Integer = 0
         Dim sVersion As String = "Unknown"
         Dim ret_msg As String = ""
-        If XAPPManagerComm.SendCommand(o.IPAddress, stCommand, ret_msg, errmsg, 12889) Then
+        If XAPPManagerComm.SendCommand(o.IPAddress, stCommand, ret_msg, errmsg, MP700DEF.XMPORT) Then
             sVersion = ret_msg
             If Integer.TryParse(Right(sVersion, 3), nVersion) Then
                 sVersion = nVersion.ToString
