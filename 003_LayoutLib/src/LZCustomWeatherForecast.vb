@@ -219,8 +219,8 @@ Public Class LZCustomWeatherForecast
         ' handle zones
 
         For tli As Integer = 0 To tlo.GetUpperBound(0)
-            Dim sfdas As LayoutZone = CType(tlo(tli, 1), LayoutZone)
-            If IsNothing(sfdas) Then
+            Dim zone As LayoutZone = CType(tlo(tli, 1), LayoutZone)
+            If IsNothing(zone) Then
                 ' The token is replaced with an empty string, so the script gets an empty entry
                 ' where the element would have been.
                 jscode = jscode.Replace(CType(tlo(tli, 2), String), "") ' missing zone, take them out of the element list in the script
@@ -231,10 +231,10 @@ Public Class LZCustomWeatherForecast
             ' safe name. Changing either one breaks the selectors in the script.
             If tlo(tli, 0) = "txt" Then
                 ' text elements get a p prefix
-                jscode = jscode.Replace(CType(tlo(tli, 2), String), String.Format("#p{0}", WebsiteUtil.WebSafeName(sfdas.Name)))
+                jscode = jscode.Replace(CType(tlo(tli, 2), String), String.Format("#p{0}", WebsiteUtil.WebSafeName(zone.Name)))
             Else
                 ' icon elements plug in directly
-                jscode = jscode.Replace(CType(tlo(tli, 2), String), String.Format("#{0}", WebsiteUtil.WebSafeName(sfdas.Name)))
+                jscode = jscode.Replace(CType(tlo(tli, 2), String), String.Format("#{0}", WebsiteUtil.WebSafeName(zone.Name)))
             End If
         Next
 
