@@ -5,17 +5,17 @@ Imports System.Security.Cryptography
 Public Class FileUtils
     Public Shared Function StringToFile(ByVal strData As String, ByVal FullPath As String, Optional ByRef ErrInfo As String = "") As Boolean
         Dim bAns As Boolean = False
-        Dim objReader As StreamWriter = Nothing
+        Dim objWriter As StreamWriter = Nothing
         Try
             ' An existing file at FullPath is overwritten.
-            objReader = New StreamWriter(FullPath)
-            objReader.Write(strData)
-            objReader.Close()
+            objWriter = New StreamWriter(FullPath)
+            objWriter.Write(strData)
+            objWriter.Close()
             bAns = True
         Catch ex As Exception
             ErrInfo = ex.Message
         Finally
-            If objReader IsNot Nothing Then objReader.Close()
+            If objWriter IsNot Nothing Then objWriter.Close()
         End Try
         Return bAns
     End Function

@@ -633,11 +633,11 @@ Public Class LZHtmlWidget
         Dim wpcObjName As String = WebsiteUtil.WebSafeName(Name)
 
         Dim mainHTML As New System.Text.StringBuilder("")
+        Dim pageHtml As String
         Dim stylesBlock As String
-        Dim htmlBlock As String
 
-        stylesBlock = EmbeddedResource.GetFile("html_widget_external_html.txt", "")
-        htmlBlock = ""
+        pageHtml = EmbeddedResource.GetFile("html_widget_external_html.txt", "")
+        stylesBlock = ""
 
         mainHTML.AppendLine("body")
         mainHTML.AppendLine("{")
@@ -722,12 +722,12 @@ Public Class LZHtmlWidget
         mainHTML.AppendLine("}")
         mainHTML.AppendLine()
 
-        htmlBlock &= mainHTML.ToString
+        stylesBlock &= mainHTML.ToString
 
-        stylesBlock = stylesBlock.Replace("$INSERTED_STYLES$", htmlBlock)
+        pageHtml = pageHtml.Replace("$INSERTED_STYLES$", stylesBlock)
 
         ' Clears the builder so it can be reused for the markup; the styles were already merged
-        ' into stylesBlock.
+        ' into pageHtml.
         mainHTML.Length = 0
 
         mainHTML.AppendLine("  <div id=""$WPC_NAME$"">")
@@ -743,14 +743,14 @@ Public Class LZHtmlWidget
         mainHTML.AppendLine("  </div>")
         mainHTML.AppendLine()
 
-        stylesBlock = stylesBlock.Replace("$MAINTAIN_RATIO$", CStr(IIf(Me.MaintainAspectRatio, "true", "false")))
-        stylesBlock = stylesBlock.Replace("$INSERTED_HTML$", mainHTML.ToString)
+        pageHtml = pageHtml.Replace("$MAINTAIN_RATIO$", CStr(IIf(Me.MaintainAspectRatio, "true", "false")))
+        pageHtml = pageHtml.Replace("$INSERTED_HTML$", mainHTML.ToString)
         ' $WPC_NAME$ is replaced last so it also reaches the tokens carried in by the inserted
         ' styles and by the wrapper markup above. Moving this before the two inserts would leave
         ' raw tokens in the page.
-        stylesBlock = stylesBlock.Replace("$WPC_NAME$", wpcObjName)
+        pageHtml = pageHtml.Replace("$WPC_NAME$", wpcObjName)
 
-        Return stylesBlock
+        Return pageHtml
     End Function
 
     Public Overrides Sub AdjustCoordinates(ByVal cc As CoordConvert)
