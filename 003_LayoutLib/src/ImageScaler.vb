@@ -268,8 +268,8 @@ Public Class ImageScaler
                 starty = (NewWidth - (oldWidth * Ratio)) / 2
 
             End If
-            scaledWidth = Math.Round(CDbl(oldWidth * CDbl(Ratio)))
-            scaledHeight = Math.Round(CDbl(oldHeight * CDbl(Ratio)))
+            scaledWidth = Math.Round(oldWidth * Ratio)
+            scaledHeight = Math.Round(oldHeight * Ratio)
 
 
             ResultSize = New Drawing.Size(scaledWidth, scaledHeight)
@@ -368,7 +368,7 @@ Public Class ImageScaler
         End If
         ' Math.Round rounds a .5 tie to even; for example, 2.5 becomes 2.
         Dim newWidth As Integer = Math.Round(oldWidth * Ratio)
-        Dim newHeight As Integer = Math.Round(CDbl(oldHeight * CDbl(Ratio)))
+        Dim newHeight As Integer = Math.Round(oldHeight * Ratio)
 
         Return New LayoutSize(newWidth, newHeight)
 

@@ -223,7 +223,7 @@ Public Class LZRssFeed2
                 If (Not i = 3) Then
                     nextTitleY = CInt((srt_YOffsets(i + 1) * (Height - BorderSize * 2) / 100.0R))
                 Else
-                    nextTitleY = CInt((Height - BorderSize * 2))
+                    nextTitleY = Height - BorderSize * 2
                 End If
                 sectionHeight = nextTitleY - sectionTopY
             End If

@@ -162,7 +162,7 @@ Public Class LZScrollViewer
 
             ' Same prefix-plus-file-name rule as the URL in GeneratedStyles, so the stylesheet
             ' finds the copied image.
-            Dim bgname As String = CStr(outputFilePrefix & Path.GetFileName(BackgroundImage.FileName))
+            Dim bgname As String = outputFilePrefix & Path.GetFileName(BackgroundImage.FileName)
             Dim bgoutput As WebFile = WebFile.CreateResizableImageWebFile(BackgroundImage.FileName, bgname, bgheight, bgwidth, BackgroundImageOptions.ResizingOption)
             userFilesToImport.Add(bgoutput)
         End If

@@ -234,7 +234,7 @@ Public Class LZShape
                 bgwidth = cc.ConvertWidth(Width)
             End If
 
-            Dim bgname As String = CStr(outputFilePrefix & Path.GetFileName(BackgroundImage.FileName))
+            Dim bgname As String = outputFilePrefix & Path.GetFileName(BackgroundImage.FileName)
             Dim bgoutput As WebFile = WebFile.CreateResizableImageWebFile(BackgroundImage.FileName, bgname, bgheight, bgwidth, BackgroundImageOptions.ResizingOption)
             userFilesToImport.Add(bgoutput)
         End If
