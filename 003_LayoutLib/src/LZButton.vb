@@ -305,8 +305,8 @@ Public Class LZButton
 
         ' Bit 2 of boptsMask switches vertical alignment from vertical-align to line-height or
         ' margin. An AlignVert of 0 then emits nothing.
-        If ((boptsMask And 2) <> 0) Then
-            If Me.TextProperties.AlignVert <> 0 Then
+        If ((boptsMask And BigOptions.UseDisplayTable) <> 0) Then
+            If Me.TextProperties.AlignVert <> LayoutTextProperties.VerticalAlignments.top Then
                 If Me.TextProperties.AlignVert = LayoutTextProperties.VerticalAlignments.middle Then
                     ' Middle sets the line height to the inner height. For example, Height 60 and
                     ' BorderSize 5 are converted from 50.

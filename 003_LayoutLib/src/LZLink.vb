@@ -207,10 +207,10 @@ Public Class LZLink : Inherits LayoutZone
         bStyle.AppendLine($" text-align: {Me.TextProperties.AlignHoriz.ToString()};")
 
         ' we check to see if options mask for vertical align is set
-        If (boptsMask And 2) Then
+        If (boptsMask And BigOptions.UseDisplayTable) Then
             ' use this hack for Vertical Alignment when options button has set flag
             ' default middle alignment
-            If Me.TextProperties.AlignVert <> 0 Then
+            If Me.TextProperties.AlignVert <> LayoutTextProperties.VerticalAlignments.top Then
                 ' A line height equal to the inner height centers a single line of text.
                 If Me.TextProperties.AlignVert = LayoutTextProperties.VerticalAlignments.middle Then
                     ' use line height = outer div height

@@ -142,7 +142,7 @@ Public Class LZText
         sb.AppendLine(String.Format(" text-align: {0};", Me.TextProperties.AlignHoriz.ToString()))
         ' Bit 2 of boptsMask replaces vertical-align with line-height or margin-top. With it set,
         ' top alignment emits nothing.
-        If (boptsMask And 2) <> 0 Then
+        If (boptsMask And BigOptions.UseDisplayTable) <> 0 Then
             If Me.TextProperties.AlignVert <> LayoutTextProperties.VerticalAlignments.top Then
                 If Me.TextProperties.AlignVert = LayoutTextProperties.VerticalAlignments.middle Then
                     ' A line-height equal to the inner height centres only a single line of text.
