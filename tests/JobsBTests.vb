@@ -3,7 +3,7 @@ Imports NUnit.Framework
 Imports QSPro7X_LD
 
 ''' <summary>
-''' Section B of the program's jobs: the player search, adding, editing and deleting players, and
+''' The program's player jobs: the player search, adding, editing and deleting players, and
 ''' player groups, each run from its menu item through the program's dialogs to the database.
 ''' </summary>
 <TestFixture>
@@ -33,7 +33,7 @@ Public Class JobsBTests
                        End Sub)
     End Sub
 
-    ' B1: a search finds a player on the local subnet and adds it as "<no label>"; after the
+    ' A search finds a player on the local subnet and adds it as "<no label>"; after the
     ' player's address changes, a new search reports the change and stores the new address.
     ' The search broadcasts, so the player answers from a namespace of this test's own, reached
     ' through a veth pair.
@@ -80,7 +80,7 @@ Public Class JobsBTests
         End Try
     End Sub
 
-    ' B2: Add Player stores the entered player; the same MAC again is refused.
+    ' Add Player stores the entered player; the same MAC again is refused.
     <Test>
     Public Sub B2_AddPlayerStoresThePlayerOnceOnly()
         Assert.AreEqual("Successfully added player <no label>", AddPlayer("02-00-7F-00-02-02", "127.0.2.2"))
@@ -90,7 +90,7 @@ Public Class JobsBTests
         Assert.AreEqual("127.0.2.2", Stored(New DTPlayerInfo(Db())).Rows.Find("02007F000202")(1))
     End Sub
 
-    ' B3: Edit Player saves the label, address and description of the selected player.
+    ' Edit Player saves the label, address and description of the selected player.
     <Test>
     Public Sub B3_EditPlayerSavesLabelAddressAndDescription()
         Dim mac As String = NewPlayer("0200:7f00:0203", "127.0.2.3")
@@ -108,7 +108,7 @@ Public Class JobsBTests
         Assert.AreEqual({"127.0.2.33", "Lobby screen", "by the door"}, {row(1), row(3), row(4)})
     End Sub
 
-    ' B4: Delete Player removes the selected player and its group memberships.
+    ' Delete Player removes the selected player and its group memberships.
     <Test>
     Public Sub B4_DeletePlayerRemovesThePlayerAndItsMemberships()
         Dim mac As String = NewPlayer("0200:7f00:0204", "127.0.2.4")
@@ -121,7 +121,7 @@ Public Class JobsBTests
         Assert.IsNull(Stored(New TorriLix.DTGroups(Db())).Rows.Find(New String() {"B4 group", mac}))
     End Sub
 
-    ' B5: Delete All Players empties the player table and takes the players out of their groups.
+    ' Delete All Players empties the player table and takes the players out of their groups.
     <Test>
     Public Sub B5_DeleteAllPlayersRemovesEveryPlayerAndMembership()
         Dim mac As String = NewPlayer("0200:7f00:0205", "127.0.2.5")
@@ -134,7 +134,7 @@ Public Class JobsBTests
         Assert.IsNull(Stored(New TorriLix.DTGroups(Db())).Rows.Find(New String() {"B5 group", mac}))
     End Sub
 
-    ' B6: Create Group stores a group with its description and shows its empty header.
+    ' Create Group stores a group with its description and shows its empty header.
     <Test>
     Public Sub B6_CreateGroupStoresAnEmptyGroup()
         Click(ProgramHost.MainForm.CreateGroupToolStripMenuItem)
@@ -149,7 +149,7 @@ Public Class JobsBTests
         Assert.IsFalse(Listed().Exists(Function(o) Not o.IsGroup AndAlso o.GroupName = "B6 group"))
     End Sub
 
-    ' B7: Add Player(s) to Group with a new name makes the group and puts the selected players in
+    ' Add Player(s) to Group with a new name makes the group and puts the selected players in
     ' it; a player then selected under both is one selected player.
     <Test>
     Public Sub B7_AddPlayersToGroupMakesTheGroupAndItsMembers()
@@ -166,7 +166,7 @@ Public Class JobsBTests
         Assert.AreEqual({a}, ProgramHost.Ui(Function() Table().GetSelectedPlayers().Select(Function(p) p.MACAddress).ToArray()))
     End Sub
 
-    ' B8: Remove From Group takes a grouped player out of the group and keeps the player.
+    ' Remove From Group takes a grouped player out of the group and keeps the player.
     <Test>
     Public Sub B8_RemoveFromGroupKeepsThePlayer()
         Dim mac As String = NewPlayer("0200:7f00:0208", "127.0.2.8")
@@ -179,7 +179,7 @@ Public Class JobsBTests
         Assert.IsNotNull(Stored(New DTPlayerInfo(Db())).Rows.Find(mac))
     End Sub
 
-    ' B9: Edit Group renames the group, and its members move with it.
+    ' Edit Group renames the group, and its members move with it.
     <Test>
     Public Sub B9_EditGroupRenamesTheGroupWithItsMembers()
         Dim mac As String = NewPlayer("0200:7f00:0209", "127.0.2.9")
@@ -199,7 +199,7 @@ Public Class JobsBTests
         Assert.IsTrue(Listed().Exists(Function(o) o.ID = mac AndAlso o.GroupName = "B9 renamed"))
     End Sub
 
-    ' B10: Delete Group removes the group and its memberships; its players stay.
+    ' Delete Group removes the group and its memberships; its players stay.
     <Test>
     Public Sub B10_DeleteGroupKeepsItsPlayers()
         Dim mac As String = NewPlayer("0200:7f00:020a", "127.0.2.10")
@@ -216,7 +216,7 @@ Public Class JobsBTests
         Assert.AreEqual(mac, ProgramHost.Ui(Function() Table().GetSelectedPlayers().Single().MACAddress))
     End Sub
 
-    ' B11: View > Player Label, MAC, and IP shows the label, ID and IP columns.
+    ' View > Player Label, MAC, and IP shows the label, ID and IP columns.
     <Test>
     Public Sub B11_LabelMacAndIpShowsAllThreeColumns()
         Click(ProgramHost.MainForm.PlayerNameIPandMACMenuItem)
@@ -224,7 +224,7 @@ Public Class JobsBTests
         Assert.AreEqual({True, True}, ProgramHost.Ui(Function() {Table().PlayerDataGridView1.Columns(4).Visible, Table().PlayerDataGridView1.Columns(5).Visible}))
     End Sub
 
-    ' B12: the filter box keeps only the matching players, also when a player row is the current
+    ' The filter box keeps only the matching players, also when a player row is the current
     ' one; its X shows every player again.
     <Test>
     Public Sub B12_FilterShowsOnlyMatchingPlayers()

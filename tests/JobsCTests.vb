@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports QSPro7X_LD
 
 ''' <summary>
-''' Section C: the media library. Videos, images and music are added and removed through the
+''' The media library. Videos, images and music are added and removed through the
 ''' panels' own buttons and file picker, with small media files that ffmpeg makes.
 ''' </summary>
 <TestFixture>
@@ -118,7 +118,7 @@ Public Class JobsCTests
                        End Sub)
     End Sub
 
-    ' C1: a batch with a name holding "&" is refused whole; the video then goes in with its size,
+    ' A batch with a name holding "&" is refused whole; the video then goes in with its size,
     ' length and a thumbnail, and adding it again asks before it is overwritten, also when its
     ' row has no preview id.
     <Test>
@@ -165,7 +165,7 @@ Public Class JobsCTests
         StringAssert.StartsWith("pv", CStr(DbRow(New DTMedia(Db()), "lobby.mp4")(DTMedia.cIndex.preview_id)))
     End Sub
 
-    ' C2: a double-click on the thumbnail opens the preview picker; a frame chosen from the
+    ' A double-click on the thumbnail opens the preview picker; a frame chosen from the
     ' generated ones becomes the video's thumbnail.
     <Test>
     Public Sub C2_PickAnotherThumbnail()
@@ -196,7 +196,7 @@ Public Class JobsCTests
         Assert.IsTrue(File.Exists(PreviewFile(after)))
     End Sub
 
-    ' C3: "Selected" takes the chosen video out of the library after the question; the file stays.
+    ' "Selected" takes the chosen video out of the library after the question; the file stays.
     <Test>
     Public Sub C3_RemoveSelectedVideos()
         Dim panel = ShowPanel(ProgramHost.MainForm.ToolStripBtnVideo)
@@ -213,7 +213,7 @@ Public Class JobsCTests
         Assert.IsTrue(File.Exists(gone))
     End Sub
 
-    ' C4: an image goes in with its size and an 80 pixel thumbnail.
+    ' An image goes in with its size and an 80 pixel thumbnail.
     <Test>
     Public Sub C4_AddImages()
         Dim picture As String = MakeMedia("poster.png", "-f lavfi -i testsrc=size=320x240 -frames:v 1")
@@ -226,7 +226,7 @@ Public Class JobsCTests
         End Using
     End Sub
 
-    ' C5: "Selected" takes the chosen image out of the library after the question.
+    ' "Selected" takes the chosen image out of the library after the question.
     <Test>
     Public Sub C5_RemoveSelectedImages()
         Dim panel = ShowPanel(ProgramHost.MainForm.ToolStripBtnImages)
@@ -239,7 +239,7 @@ Public Class JobsCTests
         Assert.IsNull(DbRow(New DTImages(Db()), "old.png"))
     End Sub
 
-    ' C6: an mp3 goes in with its size and its length in seconds, and no thumbnail.
+    ' An mp3 goes in with its size and its length in seconds, and no thumbnail.
     <Test>
     Public Sub C6_AddMusic()
         Dim song As String = MakeMedia("song.mp3", "-f lavfi -i sine=duration=3 -c:a libmp3lame")
@@ -251,7 +251,7 @@ Public Class JobsCTests
         Assert.AreEqual("", row(DTMusic.cIndex.preview_id))
     End Sub
 
-    ' C7: "All" empties the music library after the question.
+    ' "All" empties the music library after the question.
     <Test>
     Public Sub C7_RemoveAllMusic()
         Dim panel = ShowPanel(ProgramHost.MainForm.ToolStripBtnMusic)

@@ -6,7 +6,7 @@ Imports QSPro7X_LD
 Imports TorriLix
 
 ''' <summary>
-''' Jobs D (channels) and E (playlists) of the program, run from its Channels and Playlists panels
+''' The program's channel and playlist jobs, run from its Channels and Playlists panels
 ''' through their buttons, grid icons and editor dialogs, against the program's database.
 ''' </summary>
 <TestFixture>
@@ -106,7 +106,7 @@ Public Class JobsDETests
         Return ProgramHost.Ui(Function() CStr(DM.DataTablePlayerInfo.Table.Rows.Find(playerMac)("pl_changed")))
     End Function
 
-    ' D1: New Channel opens the editor with the first free name; OK stores the channel.
+    ' New Channel opens the editor with the first free name; OK stores the channel.
     <Test>
     Public Sub NewChannelIsStored()
         Dim panel = ShowPanel(Of UCChannel)(ProgramHost.MainForm.ToolStripBtnChannels, "m_UCChannelPanel")
@@ -126,7 +126,7 @@ Public Class JobsDETests
         Assert.AreEqual({"Tuner", "front desk", "14-1"}, {row("channel_type"), row("description"), row("channel_data")})
     End Sub
 
-    ' D2: the edit icon opens the channel in the editor; OK stores the changes under the new name.
+    ' The edit icon opens the channel in the editor; OK stores the changes under the new name.
     <Test>
     Public Sub EditedChannelIsStored()
         AddChannel("News", DTChannelInfo.Channel_Types.Tuner, "7-1")
@@ -146,7 +146,7 @@ Public Class JobsDETests
         Assert.AreEqual({"Stream", "udp://239.0.0.1:1234"}, {row("channel_type"), row("channel_data")})
     End Sub
 
-    ' D3: the delete icon asks, and Yes deletes the channel; "All" deletes every channel.
+    ' The delete icon asks, and Yes deletes the channel; "All" deletes every channel.
     <Test>
     Public Sub ChannelsAreDeleted()
         AddChannel("Old", DTChannelInfo.Channel_Types.Browser, "http://127.0.0.1/")
@@ -161,7 +161,7 @@ Public Class JobsDETests
         Assert.IsTrue(WaitFor(Function() DbRows("tbl_channel_info").Count = 0))
     End Sub
 
-    ' E1: New Playlist opens the editor on "Play List N"; a video and a channel at 10 s are saved
+    ' New Playlist opens the editor on "Play List N"; a video and a channel at 10 s are saved
     ' with a preview strip; a second playlist of that name is refused.
     <Test>
     Public Sub NewPlaylistIsStored()
@@ -205,7 +205,7 @@ Public Class JobsDETests
         Assert.IsNull(DbRow("tbl_playlist_info", "a;b"))
     End Sub
 
-    ' E2: the edit icon opens the playlist; a rename is stored and the player that last loaded it
+    ' The edit icon opens the playlist; a rename is stored and the player that last loaded it
     ' is told its playlist changed.
     <Test>
     Public Sub EditedPlaylistIsStoredAndFlagsItsPlayers()
@@ -224,7 +224,7 @@ Public Class JobsDETests
         Assert.AreEqual("Y", PlChanged("020012700E2"))
     End Sub
 
-    ' E3: the copy icon opens the editor on "Copy 1 of <name>" with the same items; OK stores a new
+    ' The copy icon opens the editor on "Copy 1 of <name>" with the same items; OK stores a new
     ' playlist beside the old one.
     <Test>
     Public Sub CopiedPlaylistIsStored()
@@ -243,7 +243,7 @@ Public Class JobsDETests
         Assert.AreEqual("N", PlChanged("020012700E3"))
     End Sub
 
-    ' E4: the delete icon asks, and Yes deletes the playlist and flags the player that last loaded it,
+    ' The delete icon asks, and Yes deletes the playlist and flags the player that last loaded it,
     ' in the database too.
     <Test>
     Public Sub DeletedPlaylistFlagsItsPlayers()

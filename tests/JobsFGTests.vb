@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports QSPro7X_LD
 
 ''' <summary>
-''' Jobs F (layouts) and G (schedules), run from the program's panels, grids and dialogs. The
+''' The layout and schedule jobs, run from the program's panels, grids and dialogs. The
 ''' layout designer is WPF and can't run here (New, Edit and Copy end in a TypeLoadException), so
 ''' layouts are made as it saves them, through the program's LayoutDesignerManager.SaveLayoutDesign.
 ''' </summary>
@@ -131,7 +131,7 @@ Public Class JobsFGTests
         Return WebLoaderProject2.DeSerialize(CStr(r(DTScheduleInfo2.cIndex.schedule_data)))
     End Function
 
-    ' F4: the delete icon asks, then removes the row and its layout file and flags the players
+    ' The delete icon asks, then removes the row and its layout file and flags the players
     ' showing the layout.
     <Test>
     Public Sub DeleteLayoutRemovesRowAndFileAndFlagsPlayers()
@@ -151,7 +151,7 @@ Public Class JobsFGTests
         Assert.AreEqual("Y", flag)
     End Sub
 
-    ' F5: Export (ZENVAFEN) writes the chosen layout to the zip the user names, in both formats;
+    ' Export (ZENVAFEN) writes the chosen layout to the zip the user names, in both formats;
     ' the old format carries the description and the preview too.
     <Test>
     Public Sub ExportLayoutWritesZipInBothFormats()
@@ -180,7 +180,7 @@ Public Class JobsFGTests
         Assert.IsTrue(File.Exists(Path.Combine(dir, "old", "preview.jpg")))
     End Sub
 
-    ' G1: a new schedule refuses a name with "/", then stores its default playlist and a calendar
+    ' A new schedule refuses a name with "/", then stores its default playlist and a calendar
     ' item.
     <Test>
     Public Sub NewScheduleWithCalendarItemIsStored()
@@ -217,7 +217,7 @@ Public Class JobsFGTests
         Assert.AreEqual(New Date(2027, 3, 1, 9, 30, 0), wlp.schedules(0).start_time)
     End Sub
 
-    ' G1: "Add Daily Schedule" stores a day's items, and Copy To gives another day the same list.
+    ' "Add Daily Schedule" stores a day's items, and Copy To gives another day the same list.
     <Test>
     Public Sub DailyScheduleItemsAreStored()
         ShowSchedules()
@@ -256,7 +256,7 @@ Public Class JobsFGTests
         Assert.AreEqual(0, sched.sunday_items.Count)
     End Sub
 
-    ' G2: the edit icon opens the schedule; a rename and an edited calendar item are stored under
+    ' The edit icon opens the schedule; a rename and an edited calendar item are stored under
     ' the new name.
     <Test>
     Public Sub EditScheduleRenamesAndEditsItsItem()
@@ -282,7 +282,7 @@ Public Class JobsFGTests
         Assert.AreEqual("Foyer", wlp.schedules.Single().playlist_name)
     End Sub
 
-    ' G3: the copy icon opens "Copy 1 of <name>" with the same items, stored as a new schedule.
+    ' The copy icon opens "Copy 1 of <name>" with the same items, stored as a new schedule.
     <Test>
     Public Sub CopyScheduleStoresCopy()
         MakeSchedule("Mornings")
@@ -295,7 +295,7 @@ Public Class JobsFGTests
         Assert.AreEqual(Stored("Mornings").Serialize(), Stored("Copy 1 of Mornings").Serialize())
     End Sub
 
-    ' G4: the delete icon asks, then removes the schedule.
+    ' The delete icon asks, then removes the schedule.
     <Test>
     Public Sub DeleteScheduleRemovesIt()
         MakeSchedule("Nights")

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports QSPro7X_LD
 
 ''' <summary>
-''' Section H: publishing a playlist, a layout or a schedule to players over the network (player
+''' Publishing a playlist, a layout or a schedule to players over the network (player
 ''' stand-ins on loopback addresses) or to a folder, and the player file manager.
 ''' </summary>
 <TestFixture>
@@ -265,7 +265,7 @@ Public Class JobsHTests
 
 #End Region
 
-    ' H1: Load/Play of the playlist "Lobby" in a layout chosen with Pick: the player receives the
+    ' Load/Play of the playlist "Lobby" in a layout chosen with Pick: the player receives the
     ' videos, the playlist and the layout page (Fast Uploading, then over HTTP) and shows the page;
     ' the program records what it loaded.
     <Test>
@@ -297,7 +297,7 @@ Public Class JobsHTests
         StringAssert.Contains("/Playlist/h4'", File.ReadAllText(Path.Combine(storage1, "HDD", "browser", "Lobby_layout.html")))
     End Sub
 
-    ' H1: Cancel while the player fetches the files stops the load.
+    ' Cancel while the player fetches the files stops the load.
     <Test>
     Public Sub LoadPlayCanceledMidUploadStops()
         ClearPlayer(storage2)
@@ -314,7 +314,7 @@ Public Class JobsHTests
         Assert.IsFalse(File.Exists(Path.Combine(storage2, "HDD", "browser", "Lobby_layout.html")))
     End Sub
 
-    ' H1: when the playlist chosen on the Player Control tab is deleted and one playlist is
+    ' When the playlist chosen on the Player Control tab is deleted and one playlist is
     ' left, the tab shows that one.
     <Test>
     Public Sub DeletedChosenPlaylistGivesWayToTheOnlyOneLeft()
@@ -337,7 +337,7 @@ Public Class JobsHTests
         Assert.AreEqual(PLAYLIST, ProgramHost.Ui(Function() panel.cboxPlaylist.Text))
     End Sub
 
-    ' H2: Stop on a playing player stops it; the idle loop then shows it without video.
+    ' Stop on a playing player stops it; the idle loop then shows it without video.
     <Test>
     Public Sub StopStopsThePlayer()
         SelectPlayers(mac2)
@@ -349,7 +349,7 @@ Public Class JobsHTests
         Assert.IsTrue(WaitForStatusIcon(mac2, UCPlayerTable.StatusImgIndex.VideoOff), "still playing")
     End Sub
 
-    ' H3: Players > Multi-Player loads both ticked players, here with Fast Uploading off, so each
+    ' Players > Multi-Player loads both ticked players, here with Fast Uploading off, so each
     ' player fetches the files from the program's web server; with none ticked it says so.
     <Test>
     Public Sub MultiPlayerLoadsEveryTickedPlayerOverHttp()
@@ -380,7 +380,7 @@ Public Class JobsHTests
         Next
     End Sub
 
-    ' H4: Publish of "Lobby" in the layout to an empty folder writes the player's folder tree, and
+    ' Publish of "Lobby" in the layout to an empty folder writes the player's folder tree, and
     ' mp7xx.conf starts the layout's page.
     <Test>
     Public Sub PublishToFolderWritesThePlayersTree()
@@ -400,7 +400,7 @@ Public Class JobsHTests
         StringAssert.StartsWith("StartupItem,Html,Lobby_layout.html", File.ReadAllText(Path.Combine(dest, "MP7XXConfig", "mp7xx.conf")))
     End Sub
 
-    ' H5: Load Schedule publishes the schedule, sends it with its media and has the player load
+    ' Load Schedule publishes the schedule, sends it with its media and has the player load
     ' it; the player status then shows it running.
     <Test>
     Public Sub LoadScheduleSendsTheScheduleAndStartsIt()
@@ -426,7 +426,7 @@ Public Class JobsHTests
                       "the player status does not show the schedule: " & ProgramHost.Ui(Function() panel.lblCurrentSchedule.Text))
     End Sub
 
-    ' H6: Stop Schedule deletes the player's start-up file and stops it.
+    ' Stop Schedule deletes the player's start-up file and stops it.
     <Test>
     Public Sub StopScheduleRemovesTheStartupFile()
         Dim conf As String = Path.Combine(storage2, "HDD", "config", "mp7xx.conf")
@@ -438,7 +438,7 @@ Public Class JobsHTests
         Assert.IsFalse(File.Exists(conf))
     End Sub
 
-    ' H7: the Player Schedule tab's Publish writes the schedule, its pages, playlists and media to
+    ' The Player Schedule tab's Publish writes the schedule, its pages, playlists and media to
     ' a folder.
     <Test>
     Public Sub PublishScheduleToFolderWritesScheduleAndMedia()
@@ -464,7 +464,7 @@ Public Class JobsHTests
         Next
     End Sub
 
-    ' H8: the File Manager lists the player's files, copies one to this PC (the player puts it on
+    ' The File Manager lists the player's files, copies one to this PC (the player puts it on
     ' the program's FTP server), plays a playlist that is on the player and deletes a file.
     <Test>
     Public Sub FileManagerListsCopiesPlaysAndDeletesPlayerFiles()

@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports QSPro7X_LD
 
 ''' <summary>
-''' Section I: the player settings and tools dialogs of the Tools menu, each run from its menu item
+''' The player settings and tools dialogs of the Tools menu, each run from its menu item
 ''' against a player stand-in on a loopback address.
 ''' </summary>
 <TestFixture>
@@ -65,7 +65,7 @@ Public Class JobsITests
         Loop
     End Sub
 
-    ' I1: a user time set on the player reads back.
+    ' A user time set on the player reads back.
     <Test>
     Public Sub SetPlayerTimeReadsBack()
         ClickMenu(PLAYER_IP, Function(m) m.SetPlayerTimeToolStripMenuItem)
@@ -90,7 +90,7 @@ Public Class JobsITests
         Return CType(dlg.Invoke(Function() dlg.Panel1.Controls.OfType(Of GroupBox)().First(Function(g) g.Text = title)), GroupBox)
     End Function
 
-    ' I2: the time zone set in Basic Controls reads back, and the resolution reads as its name.
+    ' The time zone set in Basic Controls reads back, and the resolution reads as its name.
     <Test>
     Public Sub BasicControlsSetAndGetTimeZone()
         ClickMenu(PLAYER_IP, Function(m) m.BasicControlsToolStripMenuItem)
@@ -109,7 +109,7 @@ Public Class JobsITests
         Click(dlg, dlg.OK_Button)
     End Sub
 
-    ' I3: Apply Video Output sets the player's mode and Get reads it; Apply Browser Resolution sets the
+    ' Apply Video Output sets the player's mode and Get reads it; Apply Browser Resolution sets the
     ' browser resolution after the reboot warning.
     <Test>
     Public Sub SetVideoOutputAndBrowserResolution()
@@ -134,7 +134,7 @@ Public Class JobsITests
         Click(dlg, dlg.btnCancel)
     End Sub
 
-    ' I4: MP800 Video Options sets the colour space of an MP800 and reads it back by name.
+    ' MP800 Video Options sets the colour space of an MP800 and reads it back by name.
     <Test>
     Public Sub MP800ColorSpaceSetAndGet()
         ClickMenu(MP800_IP, Function(m) m.MP800VideoOptsToolStripMenuItem)
@@ -153,7 +153,7 @@ Public Class JobsITests
         Click(dlg, dlg.OK_Button)
     End Sub
 
-    ' I5: tuner settings applied read back, a channel scan fills the table and a channel plays.
+    ' Tuner settings applied read back, a channel scan fills the table and a channel plays.
     <Test>
     Public Sub TunerControlSettingsScanAndPlay()
         ClickMenu(PLAYER_IP, Function(m) m.TunerControlToolStripMenuItem)
@@ -182,7 +182,7 @@ Public Class JobsITests
         Click(dlg, dlg.btnExit)
     End Sub
 
-    ' I6: a tuner button loaded to the player (which has a hard drive) lands in its button configuration, and Remove deletes
+    ' A tuner button loaded to the player (which has a hard drive) lands in its button configuration, and Remove deletes
     ' the start-up file.
     <Test>
     Public Sub ButtonSetupLoadAndRemove()
@@ -217,7 +217,7 @@ Public Class JobsITests
         Click(dlg, dlg.OK_Button)
     End Sub
 
-    ' I7: a picture uploaded to the SD card lands in the player's picture folder.
+    ' A picture uploaded to the SD card lands in the player's picture folder.
     <Test>
     Public Sub FileUploaderSendsAPicture()
         Dim picture As String = Path.Combine(Path.GetTempPath(), "upload-" & Guid.NewGuid().ToString("N") & ".jpg")

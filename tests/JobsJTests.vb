@@ -5,7 +5,7 @@ Imports NUnit.Framework
 Imports QSPro7X_LD
 
 ''' <summary>
-''' Section J (Maintenance menu): X-App load and erase, the X-App manager and firmware updates, and
+''' The Maintenance menu: X-App load and erase, the X-App manager and firmware updates, and
 ''' the maintenance password, run from the menu against a player stand-in on a loopback address.
 ''' </summary>
 <TestFixture>
@@ -107,7 +107,7 @@ Public Class JobsJTests
         Return ProgramHost.MainForm.MP400ACommander.SNMP.SNMPGet(QuaraRel.AppConfiguration.OIDPrefix & name, PLAYER_IP, 161, "public").resultMessage
     End Function
 
-    ' J1: the manager check finds 1.3.0 newer than the player's 120, also at the third check in a
+    ' The manager check finds 1.3.0 newer than the player's 120, also at the third check in a
     ' row, and Start Update hands the package address to the player and reboots it.
     <Test>
     Public Sub UpdatePlayerManagerPushesTheNewManager()
@@ -135,7 +135,7 @@ Public Class JobsJTests
         End Try
     End Sub
 
-    ' J2: the firmware check finds 1.2.6 newer than the player's 1.2.5, and Start Update gives
+    ' The firmware check finds 1.2.6 newer than the player's 1.2.5, and Start Update gives
     ' the player the update file's address and follows the load until it waits for the reboot.
     <Test>
     Public Sub UpdatePlayerFirmwareStartsTheUpgrade()
@@ -156,7 +156,7 @@ Public Class JobsJTests
         End Try
     End Sub
 
-    ' J2: an update file that is not on the server is reported as an error.
+    ' An update file that is not on the server is reported as an error.
     <Test>
     Public Sub UpdatePlayerFirmwareReportsAMissingUpdateFile()
         QSPro7X_LD.My.MySettings.Default.FirmwareUpdateFile = updateBase & "mp7XXupdate/Missing.xml"
@@ -171,7 +171,7 @@ Public Class JobsJTests
         End Try
     End Sub
 
-    ' J3: a .tgz package chosen with Browse is served to the player, which fetches it; Get Version
+    ' A .tgz package chosen with Browse is served to the player, which fetches it; Get Version
     ' then names it, and Erase Application removes it again.
     <Test>
     Public Sub LoadApplicationThenEraseIt()
@@ -214,7 +214,7 @@ Public Class JobsJTests
         End Try
     End Sub
 
-    ' J5 (and J4, which it guards): Ctrl+Alt+M with a wrong password leaves maintenance mode off
+    ' Ctrl+Alt+M with a wrong password leaves maintenance mode off
     ' and the CE 7XX Application Manager hidden.
     <Test>
     Public Sub WrongMaintenancePasswordKeepsSpecialFunctionsLocked()

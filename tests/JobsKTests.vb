@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports NUnit.Framework
 Imports QSPro7X_LD
 
-''' <summary>Section K: settings, help, about, update check and exit.</summary>
+''' <summary>Settings, help, about, update check and exit.</summary>
 <TestFixture>
 Public Class JobsKTests
 
@@ -13,7 +13,7 @@ Public Class JobsKTests
         ProgramHost.Start()
     End Sub
 
-    ' K1: Main > Setup shows the saved values, and OK saves every one of them where the program
+    ' Main > Setup shows the saved values, and OK saves every one of them where the program
     ' reads it (the video mode too, which Load/Play sends to players).
     <Test>
     Public Sub SetupSavesEachSettingWhereTheProgramReadsIt()
@@ -58,7 +58,7 @@ Public Class JobsKTests
         End Try
     End Sub
 
-    ' K2: Help > Help opens the help window on the help's start page, and a dialog's Help button
+    ' Help > Help opens the help window on the help's start page, and a dialog's Help button
     ' opens its page at its section.
     <Test>
     Public Sub HelpOpensThePageAndSection()
@@ -85,7 +85,7 @@ Public Class JobsKTests
         Return New Uri(CStr(GetType(DialogWebHelp).GetField("startFile", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(dlg)))
     End Function
 
-    ' K3: Help > About shows the program's name and version, and OK closes it.
+    ' Help > About shows the program's name and version, and OK closes it.
     <Test>
     Public Sub AboutShowsNameAndVersion()
         ProgramHost.Post(Sub() ProgramHost.MainForm.AboutZENVAFENLiteToolStripMenuItem.PerformClick())
@@ -96,7 +96,7 @@ Public Class JobsKTests
         Assert.IsFalse(ProgramHost.Ui(Function() box.Visible))
     End Sub
 
-    ' K4: Help > Check For Updates asks the update address and shows the update it offers.
+    ' Help > Check For Updates asks the update address and shows the update it offers.
     <Test>
     Public Sub CheckForUpdatesShowsTheOfferedUpdate()
         ProgramHost.Post(Sub() ProgramHost.MainForm.CheckForUpdatesToolStripMenuItem.PerformClick())
@@ -110,7 +110,7 @@ Public Class JobsKTests
         Assert.AreEqual(New Object() {"An update is available.", "9.0.0.0", "Update for qspro7X", True}, shown)
     End Sub
 
-    ' K6: closing the window (as a window manager asks it to) hides it, saves its size, place,
+    ' Closing the window (as a window manager asks it to) hides it, saves its size, place,
     ' state and splitter, and the program ends once its loader has stopped. A program of its own
     ' is closed here, under a home of its own, since the shared one must keep running.
     <Test>

@@ -22,7 +22,7 @@ Public Class StartupTests
         Return names
     End Function
 
-    ' A1: a first start on an empty home creates the database with every table, before anything
+    ' A first start on an empty home creates the database with every table, before anything
     ' else of the start needs the user.
     <Test>
     Public Sub FirstStartCreatesTheDatabaseWithEveryTable()
@@ -55,7 +55,7 @@ Public Class StartupTests
         CollectionAssert.IsSubsetOf(expected, found)
     End Sub
 
-    ' A2: the older version's schedule is moved into the new table and leaves the old one.
+    ' The older version's schedule is moved into the new table and leaves the old one.
     <Test>
     Public Sub OldSchedulesAreConverted()
         Dim names = ProgramHost.Ui(Function() ProgramHost.MainForm.DataManager.DataTableScheduleInfo2.Table.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(DTScheduleInfo2.cIndex.schedule_name))).ToList())
@@ -65,7 +65,7 @@ Public Class StartupTests
         Assert.AreEqual(0, ProgramHost.Ui(Function() ProgramHost.MainForm.DataManager.DataTableScheduleInfo.Table.Rows.Count))
     End Sub
 
-    ' A3: previews that the library uses stay; the ones nothing uses are cleaned away.
+    ' Previews that the library uses stay; the ones nothing uses are cleaned away.
     <Test>
     Public Sub MediaPreviewsAreKeptAndOrphansRemoved()
         Dim previews As String = Path.Combine(Path.GetDirectoryName(ProgramHost.DatabaseFile), "previews")
@@ -73,7 +73,7 @@ Public Class StartupTests
         Assert.IsFalse(File.Exists(Path.Combine(previews, ProgramHost.ORPHAN_PREVIEW)))
     End Sub
 
-    ' A5: the start-up check asks the update address for this version and offers the newer one.
+    ' The start-up check asks the update address for this version and offers the newer one.
     <Test>
     Public Sub UpdateCheckReportsAnAvailableUpdate()
         StringAssert.StartsWith("Update available!", ProgramHost.UpdateMessage)
