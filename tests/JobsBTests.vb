@@ -38,7 +38,7 @@ Public Class JobsBTests
     ' The search broadcasts, so the player answers from a namespace of this test's own, reached
     ' through a veth pair.
     <Test>
-    Public Sub B1_PlayerSearchAddsNewPlayersAndUpdatesChangedAddresses()
+    Public Sub PlayerSearchAddsNewPlayersAndUpdatesChangedAddresses()
         Dim id As String = Process.GetCurrentProcess().Id.ToString()
         Dim peer As String = "qsb1p" & id, here As String = "qsb1a" & id, there As String = "qsb1b" & id
         Dim mac As String = "0200c6120002"
@@ -82,7 +82,7 @@ Public Class JobsBTests
 
     ' Add Player stores the entered player; the same MAC again is refused.
     <Test>
-    Public Sub B2_AddPlayerStoresThePlayerOnceOnly()
+    Public Sub AddPlayerStoresThePlayerOnceOnly()
         Assert.AreEqual("Successfully added player <no label>", AddPlayer("02-00-7F-00-02-02", "127.0.2.2"))
         WaitUntil(Function() Listed().Exists(Function(o) o.ID = "02007F000202" AndAlso o.IP = "127.0.2.2"))
         Assert.AreEqual("127.0.2.2", Stored(New DTPlayerInfo(Db())).Rows.Find("02007F000202")(1))
@@ -92,7 +92,7 @@ Public Class JobsBTests
 
     ' Edit Player saves the label, address and description of the selected player.
     <Test>
-    Public Sub B3_EditPlayerSavesLabelAddressAndDescription()
+    Public Sub EditPlayerSavesLabelAddressAndDescription()
         Dim mac As String = NewPlayer("0200:7f00:0203", "127.0.2.3")
         SelectRows(UCPlayerTable.ALL_PLAYERS_GROUP_NAME, mac)
         Click(ProgramHost.MainForm.EditNameToolStripMenuItem)
@@ -110,7 +110,7 @@ Public Class JobsBTests
 
     ' Delete Player removes the selected player and its group memberships.
     <Test>
-    Public Sub B4_DeletePlayerRemovesThePlayerAndItsMemberships()
+    Public Sub DeletePlayerRemovesThePlayerAndItsMemberships()
         Dim mac As String = NewPlayer("0200:7f00:0204", "127.0.2.4")
         AddToGroup("B4 group", mac)
         SelectRows(UCPlayerTable.ALL_PLAYERS_GROUP_NAME, mac)
@@ -123,7 +123,7 @@ Public Class JobsBTests
 
     ' Delete All Players empties the player table and takes the players out of their groups.
     <Test>
-    Public Sub B5_DeleteAllPlayersRemovesEveryPlayerAndMembership()
+    Public Sub DeleteAllPlayersRemovesEveryPlayerAndMembership()
         Dim mac As String = NewPlayer("0200:7f00:0205", "127.0.2.5")
         NewPlayer("0200:7f00:0215", "127.0.2.15")
         AddToGroup("B5 group", mac)
@@ -136,7 +136,7 @@ Public Class JobsBTests
 
     ' Create Group stores a group with its description and shows its empty header.
     <Test>
-    Public Sub B6_CreateGroupStoresAnEmptyGroup()
+    Public Sub CreateGroupStoresAnEmptyGroup()
         Click(ProgramHost.MainForm.CreateGroupToolStripMenuItem)
         Dim dlg As DialogNewGroup = ProgramHost.WaitForForm(Of DialogNewGroup)()
         dlg.Invoke(Sub()
@@ -152,7 +152,7 @@ Public Class JobsBTests
     ' Add Player(s) to Group with a new name makes the group and puts the selected players in
     ' it; a player then selected under both is one selected player.
     <Test>
-    Public Sub B7_AddPlayersToGroupMakesTheGroupAndItsMembers()
+    Public Sub AddPlayersToGroupMakesTheGroupAndItsMembers()
         Dim a As String = NewPlayer("0200:7f00:0207", "127.0.2.7")
         Dim b As String = NewPlayer("0200:7f00:0217", "127.0.2.17")
         AddToGroup("B7 group", a, b)
@@ -168,7 +168,7 @@ Public Class JobsBTests
 
     ' Remove From Group takes a grouped player out of the group and keeps the player.
     <Test>
-    Public Sub B8_RemoveFromGroupKeepsThePlayer()
+    Public Sub RemoveFromGroupKeepsThePlayer()
         Dim mac As String = NewPlayer("0200:7f00:0208", "127.0.2.8")
         AddToGroup("B8 group", mac)
         SelectRows("B8 group", mac)
@@ -181,7 +181,7 @@ Public Class JobsBTests
 
     ' Edit Group renames the group, and its members move with it.
     <Test>
-    Public Sub B9_EditGroupRenamesTheGroupWithItsMembers()
+    Public Sub EditGroupRenamesTheGroupWithItsMembers()
         Dim mac As String = NewPlayer("0200:7f00:0209", "127.0.2.9")
         AddToGroup("B9 group", mac)
         SelectRows("B9 group")
@@ -201,7 +201,7 @@ Public Class JobsBTests
 
     ' Delete Group removes the group and its memberships; its players stay.
     <Test>
-    Public Sub B10_DeleteGroupKeepsItsPlayers()
+    Public Sub DeleteGroupKeepsItsPlayers()
         Dim mac As String = NewPlayer("0200:7f00:020a", "127.0.2.10")
         AddToGroup("B10 group", mac)
         SelectRows("B10 group")
@@ -218,7 +218,7 @@ Public Class JobsBTests
 
     ' View > Player Label, MAC, and IP shows the label, ID and IP columns.
     <Test>
-    Public Sub B11_LabelMacAndIpShowsAllThreeColumns()
+    Public Sub LabelMacAndIpShowsAllThreeColumns()
         Click(ProgramHost.MainForm.PlayerNameIPandMACMenuItem)
         WaitUntil(Function() ProgramHost.Ui(Function() Table().PlayerDataGridView1.Columns(6).Visible))
         Assert.AreEqual({True, True}, ProgramHost.Ui(Function() {Table().PlayerDataGridView1.Columns(4).Visible, Table().PlayerDataGridView1.Columns(5).Visible}))
@@ -227,7 +227,7 @@ Public Class JobsBTests
     ' The filter box keeps only the matching players, also when a player row is the current
     ' one; its X shows every player again.
     <Test>
-    Public Sub B12_FilterShowsOnlyMatchingPlayers()
+    Public Sub FilterShowsOnlyMatchingPlayers()
         Dim mac As String = NewPlayer("0200:7f00:020c", "127.0.2.12")
         Dim other As String = NewPlayer("0200:7f00:021c", "127.0.2.28")
         Click(ProgramHost.MainForm.ViewPlayerNameAndIPToolStripMenuItem)

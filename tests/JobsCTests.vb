@@ -122,7 +122,7 @@ Public Class JobsCTests
     ' length and a thumbnail, and adding it again asks before it is overwritten, also when its
     ' row has no preview id.
     <Test>
-    Public Sub C1_AddVideos()
+    Public Sub AddVideos()
         Dim video As String = MakeVideo("lobby.mp4")
         Dim bad As String = Path.Combine(media, "a&b.mp4")
         File.Copy(video, bad)
@@ -168,7 +168,7 @@ Public Class JobsCTests
     ' A double-click on the thumbnail opens the preview picker; a frame chosen from the
     ' generated ones becomes the video's thumbnail.
     <Test>
-    Public Sub C2_PickAnotherThumbnail()
+    Public Sub PickAnotherThumbnail()
         Dim panel = ShowPanel(ProgramHost.MainForm.ToolStripBtnVideo)
         AddFiles(panel, MakeVideo("hall.mp4"))
         WaitForBatch()
@@ -198,7 +198,7 @@ Public Class JobsCTests
 
     ' "Selected" takes the chosen video out of the library after the question; the file stays.
     <Test>
-    Public Sub C3_RemoveSelectedVideos()
+    Public Sub RemoveSelectedVideos()
         Dim panel = ShowPanel(ProgramHost.MainForm.ToolStripBtnVideo)
         Dim gone As String = MakeVideo("gone.mp4")
         AddFiles(panel, gone, MakeVideo("kept.mp4"))
@@ -215,7 +215,7 @@ Public Class JobsCTests
 
     ' An image goes in with its size and an 80 pixel thumbnail.
     <Test>
-    Public Sub C4_AddImages()
+    Public Sub AddImages()
         Dim picture As String = MakeMedia("poster.png", "-f lavfi -i testsrc=size=320x240 -frames:v 1")
         AddFiles(ShowPanel(ProgramHost.MainForm.ToolStripBtnImages), picture)
         WaitForBatch()
@@ -228,7 +228,7 @@ Public Class JobsCTests
 
     ' "Selected" takes the chosen image out of the library after the question.
     <Test>
-    Public Sub C5_RemoveSelectedImages()
+    Public Sub RemoveSelectedImages()
         Dim panel = ShowPanel(ProgramHost.MainForm.ToolStripBtnImages)
         AddFiles(panel, MakeMedia("old.png", "-f lavfi -i testsrc=size=64x48 -frames:v 1"))
         WaitForBatch()
@@ -241,7 +241,7 @@ Public Class JobsCTests
 
     ' An mp3 goes in with its size and its length in seconds, and no thumbnail.
     <Test>
-    Public Sub C6_AddMusic()
+    Public Sub AddMusic()
         Dim song As String = MakeMedia("song.mp3", "-f lavfi -i sine=duration=3 -c:a libmp3lame")
         AddFiles(ShowPanel(ProgramHost.MainForm.ToolStripBtnMusic), song)
         WaitForBatch()
@@ -253,7 +253,7 @@ Public Class JobsCTests
 
     ' "All" empties the music library after the question.
     <Test>
-    Public Sub C7_RemoveAllMusic()
+    Public Sub RemoveAllMusic()
         Dim panel = ShowPanel(ProgramHost.MainForm.ToolStripBtnMusic)
         AddFiles(panel, MakeMedia("tune.mp3", "-f lavfi -i sine=duration=2 -c:a libmp3lame"))
         WaitForBatch()
