@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Builds every part of the suite and runs the tests under Mono; ends on "N passed, N failed".
-# Arguments are handed to the NUnit console (e.g. --where "class =~ JobsHTests") and run once.
+# Arguments are handed to the NUnit console (e.g. --where "class =~ PublishingTests") and run once.
 set -o pipefail
 cd "$(dirname "$0")"
 dotnet build Suite.slnx -nologo -v:q -clp:ErrorsOnly || exit 1

@@ -9,7 +9,7 @@ Imports QSPro7X_LD
 ''' panels' own buttons and file picker, with small media files that ffmpeg makes.
 ''' </summary>
 <TestFixture>
-Public Class JobsCTests
+Public Class MediaLibraryTests
     Private Const FFMPEG As String = "/usr/bin/ffmpeg"
     Private media As String
 

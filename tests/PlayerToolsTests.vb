@@ -9,7 +9,7 @@ Imports QSPro7X_LD
 ''' against a player stand-in on a loopback address.
 ''' </summary>
 <TestFixture>
-Public Class JobsITests
+Public Class PlayerToolsTests
     Private Const PLAYER_IP As String = "127.0.9.1"
     Private Const MP800_IP As String = "127.0.9.2"
     Private storage As String

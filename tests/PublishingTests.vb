@@ -9,7 +9,7 @@ Imports QSPro7X_LD
 ''' stand-ins on loopback addresses) or to a folder, and the player file manager.
 ''' </summary>
 <TestFixture>
-Public Class JobsHTests
+Public Class PublishingTests
 
     Private Const PLAYER1 As String = "127.0.8.2"
     Private Const PLAYER2 As String = "127.0.8.3"

@@ -7,7 +7,7 @@ Imports QSPro7X_LD
 ''' player groups, each run from its menu item through the program's dialogs to the database.
 ''' </summary>
 <TestFixture>
-Public Class JobsBTests
+Public Class PlayerListTests
 
     <OneTimeSetUp>
     Public Sub StartProgram()

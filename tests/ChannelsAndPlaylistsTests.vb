@@ -10,7 +10,7 @@ Imports TorriLix
 ''' through their buttons, grid icons and editor dialogs, against the program's database.
 ''' </summary>
 <TestFixture>
-Public Class JobsDETests
+Public Class ChannelsAndPlaylistsTests
 
     <OneTimeSetUp>
     Public Sub StartProgram()

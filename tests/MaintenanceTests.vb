@@ -9,7 +9,7 @@ Imports QSPro7X_LD
 ''' the maintenance password, run from the menu against a player stand-in on a loopback address.
 ''' </summary>
 <TestFixture>
-Public Class JobsJTests
+Public Class MaintenanceTests
     Private Const PLAYER_IP As String = "127.0.74.1"
     Private Const PLAYER_MAC As String = "02007F004A01"
     Private storage As String

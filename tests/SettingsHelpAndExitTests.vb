@@ -6,7 +6,7 @@ Imports QSPro7X_LD
 
 ''' <summary>Settings, help, about, update check and exit.</summary>
 <TestFixture>
-Public Class JobsKTests
+Public Class SettingsHelpAndExitTests
 
     <OneTimeSetUp>
     Public Sub StartProgram()

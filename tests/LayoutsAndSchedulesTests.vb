@@ -10,7 +10,7 @@ Imports QSPro7X_LD
 ''' layouts are made as it saves them, through the program's LayoutDesignerManager.SaveLayoutDesign.
 ''' </summary>
 <TestFixture>
-Public Class JobsFGTests
+Public Class LayoutsAndSchedulesTests
 
     <OneTimeSetUp>
     Public Sub StartProgram()
