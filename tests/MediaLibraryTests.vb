@@ -168,7 +168,7 @@ Public Class MediaLibraryTests
     ' A double-click on the thumbnail opens the preview picker; a frame chosen from the
     ' generated ones becomes the video's thumbnail.
     <Test>
-    Public Sub PickAnotherThumbnail()
+    Public Sub ChangeVideoThumbnail()
         Dim panel = ShowPanel(ProgramHost.MainForm.ToolStripBtnVideo)
         AddFiles(panel, MakeVideo("hall.mp4"))
         WaitForBatch()
@@ -198,7 +198,7 @@ Public Class MediaLibraryTests
 
     ' "Selected" takes the chosen video out of the library after the question; the file stays.
     <Test>
-    Public Sub RemoveSelectedVideos()
+    Public Sub ClearSelectedVideos()
         Dim panel = ShowPanel(ProgramHost.MainForm.ToolStripBtnVideo)
         Dim gone As String = MakeVideo("gone.mp4")
         AddFiles(panel, gone, MakeVideo("kept.mp4"))
@@ -215,7 +215,7 @@ Public Class MediaLibraryTests
 
     ' An image goes in with its size and an 80 pixel thumbnail.
     <Test>
-    Public Sub AddImages()
+    Public Sub ImagesAreAdded()
         Dim picture As String = MakeMedia("poster.png", "-f lavfi -i testsrc=size=320x240 -frames:v 1")
         AddFiles(ShowPanel(ProgramHost.MainForm.ToolStripBtnImages), picture)
         WaitForBatch()
@@ -228,7 +228,7 @@ Public Class MediaLibraryTests
 
     ' "Selected" takes the chosen image out of the library after the question.
     <Test>
-    Public Sub RemoveSelectedImages()
+    Public Sub ImagesAreClearedWhenSelected()
         Dim panel = ShowPanel(ProgramHost.MainForm.ToolStripBtnImages)
         AddFiles(panel, MakeMedia("old.png", "-f lavfi -i testsrc=size=64x48 -frames:v 1"))
         WaitForBatch()
@@ -241,7 +241,7 @@ Public Class MediaLibraryTests
 
     ' An mp3 goes in with its size and its length in seconds, and no thumbnail.
     <Test>
-    Public Sub AddMusic()
+    Public Sub MusicIsAdded()
         Dim song As String = MakeMedia("song.mp3", "-f lavfi -i sine=duration=3 -c:a libmp3lame")
         AddFiles(ShowPanel(ProgramHost.MainForm.ToolStripBtnMusic), song)
         WaitForBatch()
@@ -253,7 +253,7 @@ Public Class MediaLibraryTests
 
     ' "All" empties the music library after the question.
     <Test>
-    Public Sub RemoveAllMusic()
+    Public Sub MusicIsClearedWithAll()
         Dim panel = ShowPanel(ProgramHost.MainForm.ToolStripBtnMusic)
         AddFiles(panel, MakeMedia("tune.mp3", "-f lavfi -i sine=duration=2 -c:a libmp3lame"))
         WaitForBatch()
