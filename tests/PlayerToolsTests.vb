@@ -203,7 +203,7 @@ Public Class PlayerToolsTests
         WaitUntil(status, Function() status.OK_Button.Enabled, Function() status.TextBox1.Text, 90)
         StringAssert.Contains("successful", status.Invoke(Function() status.TextBox1.Text))
         Click(status, status.OK_Button)
-        WaitUntil(dlg, Function() Not status.Visible, Function() "the status dialog is still shown")
+        WaitUntil(dlg, Function() Not status.Visible AndAlso Not status.Modal, Function() "the status dialog is still shown")
         Dim config As String = Path.Combine(storage, "HDD", "config")
         StringAssert.Contains("27-1", File.ReadAllText(Path.Combine(config, "xappcfg.txt")))
         StringAssert.Contains("kiosk", File.ReadAllText(Path.Combine(config, "mp7xx.conf")))
