@@ -250,8 +250,6 @@ Public Class UCPlayerTable
                         If Not playerIDList.Contains(existingP_id) Then
                             pObjList.Add(p)
                             playerIDList.Add(existingP_id)
-                        Else
-                            playerIDList.Add(existingP_id)
                         End If
 
                     Else
@@ -268,8 +266,6 @@ Public Class UCPlayerTable
                             ' to the data store here.
                             Dim tempP As New PlayerObj(newP_IP, newPid, False, String.Empty)
                             pObjList.Add(tempP)
-                            playerIDList.Add(existingP_id)
-                        Else
                             playerIDList.Add(existingP_id)
                         End If
                     End If
