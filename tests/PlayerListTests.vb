@@ -108,7 +108,8 @@ Public Class PlayerListTests
         Assert.AreEqual({"127.0.2.33", "Lobby screen", "by the door"}, {row(1), row(3), row(4)})
     End Sub
 
-    ' Delete Player removes the selected player and its group memberships.
+    ' Delete Player removes the selected player and its group memberships, and the status
+    ' monitor stops polling it.
     <Test>
     Public Sub DeletePlayerRemovesThePlayerAndItsMemberships()
         Dim mac As String = NewPlayer("0200:7f00:0204", "127.0.2.4")
@@ -119,6 +120,8 @@ Public Class PlayerListTests
         WaitUntil(Function() Not Listed().Exists(Function(o) o.ID = mac))
         Assert.IsNull(Stored(New DTPlayerInfo(Db())).Rows.Find(mac))
         Assert.IsNull(Stored(New TorriLix.DTGroups(Db())).Rows.Find(New String() {"B4 group", mac}))
+        Dim monitored = CType(GetType(Main).GetField("mIdleLoopData", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(ProgramHost.MainForm), TNETLoader.IdleLoopData)
+        Assert.IsFalse(monitored.players.Exists(Function(p) p.MACAddress = mac), "the status monitor still polls the deleted player")
     End Sub
 
     ' Delete All Players empties the player table and takes the players out of their groups.

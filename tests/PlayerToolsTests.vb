@@ -217,6 +217,23 @@ Public Class PlayerToolsTests
         Click(dlg, dlg.OK_Button)
     End Sub
 
+    ' Two SNMP reads queued together: each answer goes only to the caller that asked for it.
+    <Test>
+    Public Sub QueuedSnmpReadsAnswerOnlyTheirOwnCaller()
+        Dim oid As String = QuaraRel.AppConfiguration.OIDPrefix & ".monitor.videoDisplayResolution.0"
+        Dim fromNowhere As New List(Of Boolean), fromPlayer As New List(Of Boolean)
+        Dim answered As New Threading.ManualResetEventSlim()
+        ' no player answers at 127.0.9.250, so the first read fails
+        ProgramHost.MainForm.TNETLoader.SNMPGetCommand("127.0.9.250", 161, oid, Sub(failed, result) fromNowhere.Add(failed))
+        ProgramHost.MainForm.TNETLoader.SNMPGetCommand(PLAYER_IP, 161, oid, Sub(failed, result)
+                                                                                fromPlayer.Add(failed)
+                                                                                answered.Set()
+                                                                            End Sub)
+        Assert.IsTrue(answered.Wait(60000), "no answer")
+        Assert.AreEqual({True}, fromNowhere.ToArray())
+        Assert.AreEqual({False}, fromPlayer.ToArray())
+    End Sub
+
     ' A picture uploaded to the SD card lands in the player's picture folder.
     <Test>
     Public Sub FileUploaderSendsAPicture()

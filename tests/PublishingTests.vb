@@ -229,6 +229,19 @@ Public Class PublishingTests
     End Sub
 
     ''' <summary>Polls a condition on the program's UI thread for up to 30 seconds.</summary>
+    ''' <summary>Player Status on the player's Status tab opens its File Manager; waits until the file is listed.</summary>
+    Private Shared Function OpenFileManager(mac As String, fileName As String) As DialogFileManager
+        SelectPlayers(mac)
+        Dim panel = PlayerPanel
+        ProgramHost.Ui(Sub() panel.TabControl1.SelectedTab = panel.TabPage2)
+        ProgramHost.Post(Sub() panel.btnPlayerStatus.PerformClick())
+        Dim status As String = CloseStatus()
+        Dim fm = ProgramHost.WaitForForm(Of DialogFileManager)()
+        ' the list is filled once the status dialog has closed
+        Assert.IsTrue(WaitUntil(Function() fm.ListView1.Items.Cast(Of ListViewItem).Any(Function(i) i.Text = fileName)), status)
+        Return fm
+    End Function
+
     Private Shared Function WaitUntil(condition As Func(Of Boolean)) As Boolean
         Dim deadline As Date = Now.AddSeconds(30)
         Do Until ProgramHost.Ui(condition)
@@ -465,7 +478,8 @@ Public Class PublishingTests
     End Sub
 
     ' The File Manager lists the player's files, copies one to this PC (the player puts it on
-    ' the program's FTP server), plays a playlist that is on the player and deletes a file.
+    ' the program's FTP server, which turns away a client at another address), plays a playlist
+    ' that is on the player and deletes a file.
     <Test>
     Public Sub FileManagerListsCopiesPlaysAndDeletesPlayerFiles()
         Dim old As String = Path.Combine(storage2, "HDD", "video", "old.mp4")
@@ -473,14 +487,7 @@ Public Class PublishingTests
         Call New Random(3).NextBytes(oldData)
         File.WriteAllBytes(old, oldData)
         File.WriteAllText(Path.Combine(storage2, "HDD", "playlist", "Morning"), "old.mp4" & vbCrLf)
-        SelectPlayers(mac2)
-        Dim panel = PlayerPanel
-        ProgramHost.Ui(Sub() panel.TabControl1.SelectedTab = panel.TabPage2)
-        ProgramHost.Post(Sub() panel.btnPlayerStatus.PerformClick())
-        Dim status As String = CloseStatus()
-        Dim fm = ProgramHost.WaitForForm(Of DialogFileManager)()
-        ' the list is filled once the status dialog has closed
-        Assert.IsTrue(WaitUntil(Function() fm.ListView1.Items.Cast(Of ListViewItem).Any(Function(i) i.Text = "old.mp4")), status)
+        Dim fm = OpenFileManager(mac2, "old.mp4")
         Dim choose = Sub(name As String) ProgramHost.Ui(Sub()
                                                             fm.ListView1.SelectedItems.Clear()
                                                             fm.ListView1.Items.Cast(Of ListViewItem).First(Function(i) i.Text = name).Selected = True
@@ -490,10 +497,17 @@ Public Class PublishingTests
         Dim pc As String = NewFolder("frompc")
         ProgramHost.Post(Sub() fm.btnCopyToPC.PerformClick())
         AnswerFolderPicker(pc)
+        Dim copying = ProgramHost.WaitForForm(Of DialogStatus)()
+        ' the server stays up a few seconds after the file is in
+        Assert.IsTrue(WaitUntil(Function() copying.TextBox1.Text.Contains("Upload complete for old.mp4")), "not uploaded")
+        Using other As New Net.Sockets.TcpClient("127.0.0.1", 21)
+            StringAssert.StartsWith("421", New StreamReader(other.GetStream()).ReadLine())
+        End Using
         StringAssert.Contains("All uploads completed successfully", CloseStatus())
         FileAssert.AreEqual(old, Path.Combine(pc, "old.mp4"))
 
         choose("Morning")
+        Dim panel = PlayerPanel
         StringAssert.Contains("Start playlist successful", RunStatus(Sub() fm.btnPlay.PerformClick()))
         Assert.IsTrue(WaitUntil(Function() panel.lblCurrentVideo.Text = "Morning"), "the player does not play the playlist")
 
@@ -504,6 +518,31 @@ Public Class PublishingTests
         Assert.IsFalse(File.Exists(old))
         Assert.IsTrue(WaitUntil(Function() Not fm.ListView1.Items.Cast(Of ListViewItem).Any(Function(i) i.Text = "old.mp4")))
         ProgramHost.Ui(Sub() fm.btnClose.PerformClick())
+    End Sub
+
+    ' A player on a subnet that no address of this PC is on: Copy Files to PC finds no server
+    ' address for it and says so.
+    <Test>
+    Public Sub CopyToPCReportsThatNoServerAddressWasFound()
+        ' a local route makes 10.77.0.x this machine's without an interface address on that subnet
+        Process.Start("ip", "route replace local 10.77.0.0/24 dev lo").WaitForExit()
+        Dim storage As String = ProgramHost.StartPlayer("10.77.0.2")
+        File.WriteAllBytes(Path.Combine(storage, "HDD", "video", "far.mp4"), New Byte(99) {})
+        Dim mac As String = AddPlayer("10.77.0.2")
+        Try
+            Dim fm = OpenFileManager(mac, "far.mp4")
+            ProgramHost.Ui(Sub() fm.ListView1.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "far.mp4").Selected = True)
+            ProgramHost.Post(Sub() fm.btnCopyToPC.PerformClick())
+            AnswerFolderPicker(NewFolder("frompc"))
+            StringAssert.Contains("Failed to detect FTP server IP", CloseStatus())
+            ProgramHost.Ui(Sub() fm.btnClose.PerformClick())
+        Finally
+            ProgramHost.Ui(Sub()
+                               PlayerDataObj.Instance().DeletePlayer(mac)
+                               ProgramHost.MainForm.PopulateTreeView()
+                               ProgramHost.MainForm.ReloadIdleStatusMonitor()
+                           End Sub)
+        End Try
     End Sub
 
 End Class

@@ -636,9 +636,8 @@ Public Class Main
             For Each p In pList
                 PDataObj.DeletePlayer(p.MACAddress)
             Next
-            If (Not DoRemovePlayerFromGroup(pList, "", True)) Then
-                ReloadIdleStatusMonitor()
-            End If
+            DoRemovePlayerFromGroup(pList, "", True)
+            ReloadIdleStatusMonitor()
         End If
 
 

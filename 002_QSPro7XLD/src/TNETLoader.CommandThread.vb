@@ -402,7 +402,7 @@ Partial Public Class TNETLoader
             r = True
         Else
             IPString = ""
-            r = True
+            r = False
         End If
         Return r
     End Function
@@ -568,8 +568,8 @@ Partial Public Class TNETLoader
         scp.OIDstr = snmpOID
         scp.callerHandler = Handler
 
-        ' The caller's handler stays attached from queueing until its command has run. Any other
-        ' handler attached at that moment also receives this result.
+        ' The caller's handler stays attached to SNMPResultEvent until its command has run, but the
+        ' result is handed to that handler alone, not raised to every attached handler.
         AddHandler Me.SNMPResultEvent, Handler
         Me.PushCommand("GET_SNMP_COMMAND", scp)
 
@@ -609,9 +609,9 @@ Partial Public Class TNETLoader
     Private Sub RunSNMPGetCommand(ByVal parms As SNMPCommandParms)
         Dim sr As SNMPResult = Me.Commander.SNMP.SNMPGet(parms.OIDstr, parms.IPAddress, 161, "public")
         If sr.snmpError Then
-            RaiseEvent SNMPResultEvent(True, sr.resultMessage)
+            parms.callerHandler(True, sr.resultMessage)
         Else
-            RaiseEvent SNMPResultEvent(False, sr.resultMessage)
+            parms.callerHandler(False, sr.resultMessage)
         End If
 
         ' Each run detaches exactly one attachment of its caller's handler, balancing the
@@ -622,9 +622,9 @@ Partial Public Class TNETLoader
     Private Sub RunSNMPSetCommand(ByVal parms As SNMPCommandParms)
         Dim sr As SNMPResult = Me.Commander.SNMP.SNMPSet(parms.OIDstr, parms.IPAddress, 161, "public", parms.SetValue, parms.snmptype)
         If sr.snmpError Then
-            RaiseEvent SNMPResultEvent(True, sr.resultMessage)
+            parms.callerHandler(True, sr.resultMessage)
         Else
-            RaiseEvent SNMPResultEvent(False, sr.resultMessage)
+            parms.callerHandler(False, sr.resultMessage)
         End If
         RemoveHandler Me.SNMPResultEvent, parms.callerHandler
     End Sub

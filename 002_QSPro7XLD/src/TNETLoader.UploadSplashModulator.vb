@@ -320,7 +320,8 @@ Partial Public Class TNETLoader
 
     Public Sub OnValidateIP(ByVal sender As Object, _
                              ByVal e As LumiSoft.Net.ValidateIP_EventArgs) Handles FtP_Server1.ValidateIPAddress
-        e.Validated = True
+        ' Only the player that was told to upload may connect.
+        e.Validated = (e.RemoteEndPoint.Address.ToString() = ftpPlayer.IPAddress)
     End Sub
 
     Public Sub OnGetFile(ByVal sender As Object, ByVal _

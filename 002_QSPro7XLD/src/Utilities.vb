@@ -121,10 +121,10 @@ Public Class Utilities
 
     Public Shared Function ValidatePort(portstr As String) As Boolean
 
-        ' Only the first character is tested; the whole string then goes to CInt, which throws for
-        ' input such as "8x". Accepted range is 1 to 65535.
-        If Char.IsDigit(CChar(portstr)) Then
-            Dim port As Integer = CInt(portstr)
+        ' The string must start with a digit and parse whole as an Integer, so "8x" or a number
+        ' too large is refused. Accepted range is 1 to 65535.
+        Dim port As Integer
+        If Char.IsDigit(CChar(portstr)) AndAlso Integer.TryParse(portstr, port) Then
             If port > &HFFFF Or port < 1 Then
                 Return False
             Else

@@ -94,13 +94,16 @@ Public Class ImageScaler
         ScaleImage = True
 
         Dim OrgImage As System.Drawing.Image = Nothing
+        Dim newimage As System.Drawing.Bitmap = Nothing
+        Dim g As System.Drawing.Graphics = Nothing
         Try
             OrgImage = System.Drawing.Image.FromFile(sourceFile)
 
-            Dim newimage As System.Drawing.Bitmap = New System.Drawing.Bitmap(newWidth, newHeight)
+            newimage = New System.Drawing.Bitmap(newWidth, newHeight)
             ' The destination is one pixel larger than the bitmap, so scaled content reaches the
             ' right and bottom edges; the excess is clipped.
-            System.Drawing.Graphics.FromImage(newimage).DrawImage(OrgImage, 0, 0, newimage.Width + 1, newimage.Height + 1)
+            g = System.Drawing.Graphics.FromImage(newimage)
+            g.DrawImage(OrgImage, 0, 0, newimage.Width + 1, newimage.Height + 1)
 
 
             Dim ext As String = System.IO.Path.GetExtension(sourceFile)
@@ -121,6 +124,12 @@ Public Class ImageScaler
         If Not IsNothing(OrgImage) Then
             OrgImage.Dispose()
         End If
+        If Not IsNothing(g) Then
+            g.Dispose()
+        End If
+        If Not IsNothing(newimage) Then
+            newimage.Dispose()
+        End If
     End Function
 
     ' scale image by factor
@@ -135,6 +144,7 @@ Public Class ImageScaler
 
         Dim orgImage As System.Drawing.Image = Nothing
         Dim g As System.Drawing.Graphics = Nothing
+        Dim newimage As System.Drawing.Bitmap = Nothing
         Try
             orgImage = System.Drawing.Image.FromFile(sourceFile)
 
@@ -144,7 +154,7 @@ Public Class ImageScaler
             W = Math.Round(Convert.ToSingle(orgImage.Width) * widthFactor, 0)
             H = Math.Round(Convert.ToSingle(orgImage.Height) * heightFactor, 0)
 
-            Dim newimage As System.Drawing.Bitmap = New System.Drawing.Bitmap(W, H)
+            newimage = New System.Drawing.Bitmap(W, H)
             g = System.Drawing.Graphics.FromImage(newimage)
             g.DrawImage(orgImage, 0, 0, newimage.Width + 1, newimage.Height + 1)
 
@@ -164,6 +174,9 @@ Public Class ImageScaler
 
         If Not IsNothing(g) Then
             g.Dispose()
+        End If
+        If Not IsNothing(newimage) Then
+            newimage.Dispose()
         End If
     End Function
 

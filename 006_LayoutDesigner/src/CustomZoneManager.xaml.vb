@@ -2,8 +2,9 @@ Class CustomZoneManager
     Private Shared ManagerInitialized As Boolean = False
     Private ZoneCollections As New Dictionary(Of String, CustomZoneCollection)
     Public Shared Sub ShowWindow(ByVal owner As System.Windows.Window, ByVal ccollection As String)
-        Dim FM As New FontManager
+        Dim FM As New CustomZoneManager
         FM.Owner = owner
+        FM.GetCustomZoneCollection(ccollection)
         FM.ShowDialog()
     End Sub
 

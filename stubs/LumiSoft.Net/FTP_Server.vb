@@ -88,7 +88,7 @@ Namespace FTP.Server
                 s.Writer = New StreamWriter(net, New UTF8Encoding(False))
                 s.Writer.AutoFlush = True
 
-                Dim check As New ValidateIP_EventArgs()
+                Dim check As New ValidateIP_EventArgs(DirectCast(s.Control.Client.RemoteEndPoint, IPEndPoint))
                 RaiseEvent ValidateIPAddress(Me, check)
                 If Not check.Validated Then
                     Reply(s, "421 Access denied")

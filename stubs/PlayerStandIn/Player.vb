@@ -24,6 +24,7 @@ Public Class Player
     Public ReadOnly MAC As Byte()
     Private ReadOnly mMIB As MIBTree
     Private ReadOnly mLock As New Object
+    Private ReadOnly mAddress As IPAddress
     Private ReadOnly mValues As New Dictionary(Of String, SNMPVarBind)
     Private ReadOnly mChannels As New List(Of Integer())
     Private mClockOffset As Long = 0
@@ -38,6 +39,7 @@ Public Class Player
 
     Public Sub New(ByVal address As IPAddress, ByVal storageRoot As String, ByVal mib As MIBTree, ByVal isMP800 As Boolean)
         Me.StorageRoot = storageRoot
+        mAddress = address
         mMIB = mib
         Dim a As Byte() = address.GetAddressBytes()
         MAC = New Byte() {&H2, &H0, a(0), a(1), a(2), a(3)}
@@ -394,7 +396,8 @@ Public Class Player
     End Function
 
     ''' <summary>
-    ''' media.ftpPut "VIDEO,<file>,ftp://<server>": sends a file of the active medium to that FTP server.
+    ''' media.ftpPut "VIDEO,<file>,ftp://<server>": sends a file of the active medium to that FTP server, logged in as
+    ''' anonymous and connecting from the player's own address.
     ''' </summary>
     Private Function StartFtpPut(ByVal command As String) As Boolean
         Dim parts As String() = command.Split(","c)
@@ -406,15 +409,31 @@ Public Class Player
             OrElse uri.Scheme <> "ftp" OrElse Not IsThisMachine(uri.Host) Then Return False
         ThreadPool.QueueUserWorkItem(Sub(state As Object)
                                          Try
-                                             Dim request As FtpWebRequest = CType(WebRequest.Create(uri), FtpWebRequest)
-                                             request.Method = WebRequestMethods.Ftp.UploadFile
-                                             request.Proxy = Nothing
-                                             request.Credentials = New NetworkCredential("anonymous", "player@")
-                                             Dim data As Byte() = File.ReadAllBytes(source)
-                                             Using s As Stream = request.GetRequestStream()
-                                                 s.Write(data, 0, data.Length)
+                                             Using control As New TcpClient(New IPEndPoint(mAddress, 0))
+                                                 control.Connect(uri.Host, If(uri.Port > 0, uri.Port, 21))
+                                                 Dim reader As New StreamReader(control.GetStream())
+                                                 Dim writer As New StreamWriter(control.GetStream()) With {.AutoFlush = True, .NewLine = vbCrLf}
+                                                 ' sends a command (none: only reads) and returns the reply; a 4xx or 5xx reply ends the upload
+                                                 Dim ask = Function(line As String) As String
+                                                               If line IsNot Nothing Then writer.WriteLine(line)
+                                                               Dim answer As String = reader.ReadLine()
+                                                               If answer Is Nothing OrElse answer(0) > "3"c Then Throw New IOException(If(answer, "connection closed"))
+                                                               Return answer
+                                                           End Function
+                                                 ask(Nothing)
+                                                 ask("USER anonymous")
+                                                 ask("PASS player@")
+                                                 ask("TYPE I")
+                                                 Dim pasv As String() = ask("PASV").Split("("c, ")"c)(1).Split(","c)
+                                                 Using data As New TcpClient(New IPEndPoint(mAddress, 0))
+                                                     data.Connect(String.Join(".", pasv, 0, 4), CInt(pasv(4)) * 256 + CInt(pasv(5)))
+                                                     ask("STOR " & Path.GetFileName(parts(1)))
+                                                     Dim bytes As Byte() = File.ReadAllBytes(source)
+                                                     data.GetStream().Write(bytes, 0, bytes.Length)
+                                                 End Using
+                                                 ask(Nothing)
+                                                 ask("QUIT")
                                              End Using
-                                             request.GetResponse().Close()
                                              Console.WriteLine("sent {0} -> {1}", source, uri)
                                          Catch ex As Exception
                                              Console.WriteLine("ftp put {0} failed: {1}", uri, ex.Message)
